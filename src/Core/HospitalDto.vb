@@ -1,0 +1,6 @@
+Namespace Cylaza.Mediware.CAS.Core
+    Public Class HospitalDto
+        Public Property HospitalName As String
+        Public Property HospitalDecimal As Integer
+    End Class
+End Namespace
