@@ -1,0 +1,8 @@
+' Requests the started page (tests/run starts it) over HTTP.
+Public Module DosPrintPage
+    Public Function Request(ByVal query As String) As String
+        Using client As New System.Net.WebClient With {.Encoding = System.Text.Encoding.UTF8}
+            Return client.DownloadString(If(Environment.GetEnvironmentVariable("DOSPRINT_URL"), "http://127.0.0.1:8080/DosPrint.aspx") + "?" + query)
+        End Using
+    End Function
+End Module
