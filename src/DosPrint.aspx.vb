@@ -780,16 +780,16 @@ Public Class Pharmacy_DosPrint
                             _build.AppendLine("")
                         End If
                         If billdata.Rows.Count = billcounter And _sLineno <= 2 Then
-                            slProcessCount1 = 1
-                            _item_name = _sLineno
+                            sProcessCount = 1
+                            sLineCount = _sLineno
                         ElseIf billdata.Rows.Count = _counter And _sLineno > 2 Then
-                            _item_name = _sLineno
-                            For _item_name = _sLineno To 6
+                            sLineCount = _sLineno
+                            For sLineCount = _sLineno To 6
                                 _build.AppendLine("")
 
                             Next
                             _sLineno = 6
-                            slProcessCount1 = 1
+                            sProcessCount = 1
                         End If
 
 

@@ -1,0 +1,13 @@
+Imports Xunit
+
+Public Class MedicineReturnTests
+    <Fact>
+    Public Sub RemainingBillEndsWithItsTotalAndAmountInWords()
+        Dim bills As String = Request("ReqType=BL_PrintMedicineReturn&HCode=H1&MRCSLNO=R1&CounterName=Main&UserName=ANU&NewBill=Y")
+        Dim remaining As String = bills.Substring(bills.IndexOf("PHARMACY BILL"))
+        ' 15 Paracetamol at 25.00 a strip of 10 and 3 Amoxicillin at 12.35.
+        Assert.Contains("Total :            74.55", remaining)
+        Assert.Contains("In words : Seventy Five Rupees only", remaining)
+        Assert.Contains("User : ANU              Counter :Main                " + Chr(27) + "E" + Chr(27) + "W1              75.00", remaining)
+    End Sub
+End Class
