@@ -10,4 +10,13 @@ Public Class MedicineReturnTests
         Assert.Contains("In words : Seventy Five Rupees only", remaining)
         Assert.Contains("User : ANU              Counter :Main                " + Chr(27) + "E" + Chr(27) + "W1              75.00", remaining)
     End Sub
+
+    <Fact>
+    Public Sub ComplimentaryReturnIsZeroAndNegativeGstPrintsAsZero()
+        Dim bill As String = Request("ReqType=BL_PrintMedicineReturn&HCode=H2&MRCSLNO=R2&CounterName=Main&UserName=ANU")
+        Assert.Contains("MEDICINE RETURN BILL (Complimentary)" + Chr(27), bill)
+        Assert.Contains("1  Amoxicillin 250mg       1    0     12.35          0        12.35    6.00         0      6.00         0", bill)
+        Assert.Contains("In words : Zero", bill)
+        Assert.Contains(Chr(27) + "W1               0.00" + Chr(27), bill)
+    End Sub
 End Class
