@@ -2,10 +2,6 @@ Imports Xunit
 
 ' The rules of the pharmacy bill, on tests/data.sql.
 Public Class BillTests
-    Private Function PrintBill(ByVal hospital As String, ByVal bill As String, Optional ByVal user As String = "ANU", Optional ByVal counter As String = "C1") As String
-        Return Request("ReqType=BL_PrintBill&HCode=" + hospital + "&Bill_SLNO=" + bill + "&CounterCode=C1&CounterName=Main&UserName=" + user + "&phCounterCode=" + counter + "&oucode=OU1")
-    End Function
-
     <Fact>
     Public Sub LayoutFollowsTheHospitalsGstSetting()
         Dim gst As String = PrintBill("H2", "B2")

@@ -5,4 +5,8 @@ Public Module DosPrintPage
             Return client.DownloadString(If(Environment.GetEnvironmentVariable("DOSPRINT_URL"), "http://127.0.0.1:8080/DosPrint.aspx") + "?" + query)
         End Using
     End Function
+
+    Public Function PrintBill(ByVal hospital As String, ByVal bill As String, Optional ByVal user As String = "ANU", Optional ByVal counter As String = "C1") As String
+        Return Request("ReqType=BL_PrintBill&HCode=" + hospital + "&Bill_SLNO=" + bill + "&CounterCode=C1&CounterName=Main&UserName=" + user + "&phCounterCode=" + counter + "&oucode=OU1")
+    End Function
 End Module

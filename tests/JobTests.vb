@@ -4,8 +4,7 @@ Imports Xunit
 Public Class JobTests
     <Fact>
     Public Sub PrintBillPrintsItsLinesAndRoundedAmountAndMarksTheReprint()
-        Dim query As String = "ReqType=BL_PrintBill&HCode=H1&Bill_SLNO=B1&CounterCode=C1&CounterName=Main&UserName=ANU&phCounterCode=C1&oucode=OU1"
-        Dim bill As String = Request(query)
+        Dim bill As String = PrintBill("H1", "B1")
         Assert.Contains("PHARMACY BILL" + Chr(27), bill)
         Assert.Contains("1  Paracetamol 500mg   P01       2027-08-31   20    0    25.00            50", bill)
         Assert.Contains("2  Amoxicillin 250mg   A01       2028-01-31    3    0    12.35         37.55", bill)
@@ -13,8 +12,8 @@ Public Class JobTests
         ' Counter C1 rounds to the nearest 0.50.
         Assert.Contains("User : ANU              Counter :Main                " + Chr(27) + "E" + Chr(27) + "W1              87.50", bill)
         Assert.Contains("In words : Eighty Eight Rupees only", bill)
-        Assert.Contains("PHARMACY BILL (Duplicate)" + Chr(27), Request(query))
-        Assert.Equal("", Request("ReqType=BL_PrintBill&HCode=H1&Bill_SLNO=NONE&CounterCode=C1&phCounterCode=C1&oucode=OU1"))
+        Assert.Contains("PHARMACY BILL (Duplicate)" + Chr(27), PrintBill("H1", "B1"))
+        Assert.Equal("", PrintBill("H1", "NONE"))
     End Sub
 
     <Fact>
