@@ -9,4 +9,8 @@ Public Module DosPrintPage
     Public Function PrintBill(ByVal hospital As String, ByVal bill As String, Optional ByVal user As String = "ANU", Optional ByVal counter As String = "C1") As String
         Return Request("ReqType=BL_PrintBill&HCode=" + hospital + "&Bill_SLNO=" + bill + "&CounterCode=C1&CounterName=Main&UserName=" + user + "&phCounterCode=" + counter + "&oucode=OU1")
     End Function
+
+    Public Function PrintMedicineReturn(ByVal hospital As String, ByVal returnNo As String, Optional ByVal newBill As String = "N") As String
+        Return Request("ReqType=BL_PrintMedicineReturn&HCode=" + hospital + "&MRCSLNO=" + returnNo + "&CounterName=Main&UserName=ANU&NewBill=" + newBill)
+    End Function
 End Module

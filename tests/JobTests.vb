@@ -18,7 +18,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub PrintMedicineReturnPrintsTheReturnedLinesAndTheirTotal()
-        Dim bill As String = Request("ReqType=BL_PrintMedicineReturn&HCode=H1&MRCSLNO=R1&CounterName=Main&UserName=ANU")
+        Dim bill As String = PrintMedicineReturn("H1", "R1")
         Assert.Contains("MEDICINE RETURN BILL" + Chr(27), bill)
         Assert.Contains("Bill No. :MR/001", bill)
         Assert.Contains("1  Paracetamol 500mg   P01       2027-08-31    5    0  25.00           12.50", bill)
@@ -29,7 +29,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub PrintMedicineReturnWithNewBillPrintsWhatRemainsOfTheBill()
-        Dim bills As String = Request("ReqType=BL_PrintMedicineReturn&HCode=H1&MRCSLNO=R1&CounterName=Main&UserName=ANU&NewBill=Y")
+        Dim bills As String = PrintMedicineReturn("H1", "R1", "Y")
         Dim remaining As String = bills.Substring(bills.IndexOf("PHARMACY BILL"))
         Assert.Contains("Bill No. :PB/001", remaining)
         Assert.Contains("1  Paracetamol 500mg   P01       2027-08-31   150    25.00           37.50", remaining)

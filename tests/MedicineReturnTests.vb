@@ -3,7 +3,7 @@ Imports Xunit
 Public Class MedicineReturnTests
     <Fact>
     Public Sub RemainingBillEndsWithItsTotalAndAmountInWords()
-        Dim bills As String = Request("ReqType=BL_PrintMedicineReturn&HCode=H1&MRCSLNO=R1&CounterName=Main&UserName=ANU&NewBill=Y")
+        Dim bills As String = PrintMedicineReturn("H1", "R1", "Y")
         Dim remaining As String = bills.Substring(bills.IndexOf("PHARMACY BILL"))
         ' 15 Paracetamol at 25.00 a strip of 10 and 3 Amoxicillin at 12.35.
         Assert.Contains("Total :            74.55", remaining)
@@ -13,7 +13,7 @@ Public Class MedicineReturnTests
 
     <Fact>
     Public Sub ComplimentaryReturnIsZeroAndNegativeGstPrintsAsZero()
-        Dim bill As String = Request("ReqType=BL_PrintMedicineReturn&HCode=H2&MRCSLNO=R2&CounterName=Main&UserName=ANU")
+        Dim bill As String = PrintMedicineReturn("H2", "R2")
         Assert.Contains("MEDICINE RETURN BILL (Complimentary)" + Chr(27), bill)
         Assert.Contains("1  Amoxicillin 250mg       1    0     12.35          0        12.35    6.00         0      6.00         0", bill)
         Assert.Contains("In words : Zero", bill)
