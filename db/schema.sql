@@ -76,7 +76,7 @@ CREATE TABLE billdetail (
     bdn_retlos numeric NOT NULL DEFAULT 0,
     bdn_amount numeric NOT NULL DEFAULT 0,
     detdisamt numeric NOT NULL DEFAULT 0,
-    bmn_saletax numeric NOT NULL DEFAULT 0,
+    bmn_saletax numeric DEFAULT 0,
     bmn_cess numeric NOT NULL DEFAULT 0,
     bdn_cgstper numeric NOT NULL DEFAULT 0,
     bdn_cgstamt numeric NOT NULL DEFAULT 0,

@@ -175,7 +175,7 @@ Public Class Pharmacy_DosPrint
                     End If
                     TotalRate = FormatNumber(Convert.ToDouble(Decimal.Add(Convert.ToDecimal(LooseAmount), Convert.ToDecimal(ItemLooseRate))) + Convert.ToDouble(dr("BDN_CGSTAMT")) + Convert.ToDouble(dr("BDN_SGSTAMT")) - Convert.ToDouble(dr("detdisamt")), DecimalPlaces)
                     DiscAmt = Convert.ToDouble(dr("detdisamt"))
-                    Dim vsaletaxenba As String = FormatNumber(IIf(IsDBNull(dr("BMN_SALETAX").ToString()), "".PadLeft(5), dr("BMN_SALETAX").ToString()), DecimalPlaces)
+                    Dim vsaletaxenba As String = FormatNumber(IIf(IsDBNull(dr("BMN_SALETAX")), 0, dr("BMN_SALETAX").ToString()), DecimalPlaces)
                     Dim vitemamount As String = FormatNumber(IIf(IsDBNull(dr("ITN_MRP").ToString()), 0, dr("ITN_MRP").ToString()), DecimalPlaces)
                     Dim vitemcess As String = FormatNumber(IIf(IsDBNull(dr("bmn_cess").ToString()), 0, dr("bmn_cess").ToString()), DecimalPlaces)
                     Dim vCGSTPer As String = FormatNumber(IIf(IsDBNull(dr("BDN_CGSTPER").ToString()), 0, dr("BDN_CGSTPER").ToString()), DecimalPlaces)
@@ -673,7 +673,7 @@ Public Class Pharmacy_DosPrint
                         Dim retCGSTAmt As Integer = 0
                         Dim retSGSTAmt As Integer = 0
                         Dim leachDisamt As Decimal = 0.0
-                        Dim retDiscPer As Integer = 0
+                        Dim retDiscPer As Decimal = 0
                         If dtReturnTax.Rows.Count > 0 Then
                             retSaleTax = IIf(IsDBNull(dtReturnTax.Rows(0).Item("MRN_SALETAX")), 0, Convert.ToDecimal(dtReturnTax.Rows(0).Item("MRN_SALETAX")))
                             retCessAmt = IIf(IsDBNull(dtReturnTax.Rows(0).Item("MRN_CESS")), 0, Convert.ToDecimal(dtReturnTax.Rows(0).Item("MRN_CESS")))

@@ -46,6 +46,13 @@ Public Class BillTests
     End Sub
 
     <Fact>
+    Public Sub LineWithNoSalesTaxIsPrinted()
+        Dim bill As String = PrintBill("H1", "B6")
+        Assert.Contains("1  Amoxicillin 250mg   A01       2028-01-31    2    0    12.35          24.7", bill)
+        Assert.Contains("Total :            24.70", bill)
+    End Sub
+
+    <Fact>
     Public Sub FailureIsWrittenToTheLogFileThatWebConfigNames()
         Dim query As String = "ReqType=BL_PrintBill&HCode=H1&Bill_SLNO=B4&CounterCode=C1&phCounterCode=C1&Try=" + Guid.NewGuid().ToString("N")
         Request(query)

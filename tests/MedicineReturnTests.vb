@@ -12,6 +12,15 @@ Public Class MedicineReturnTests
     End Sub
 
     <Fact>
+    Public Sub RemainingBillTakesOffTheReturnsFractionalDiscount()
+        Dim bills As String = PrintMedicineReturn("H1", "R3", "Y")
+        Dim remaining As String = bills.Substring(bills.IndexOf("PHARMACY BILL"))
+        ' 8 Amoxicillin at 12.35 come to 98.80, less 2.5%.
+        Assert.Contains("1  Amoxicillin 250mg   A01       2028-01-31    80    12.35           96.33", remaining)
+        Assert.Contains("Total :            96.33", remaining)
+    End Sub
+
+    <Fact>
     Public Sub ComplimentaryReturnIsZeroAndNegativeGstPrintsAsZero()
         Dim bill As String = PrintMedicineReturn("H2", "R2")
         Assert.Contains("MEDICINE RETURN BILL (Complimentary)" + Chr(27), bill)

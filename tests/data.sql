@@ -44,6 +44,16 @@ INSERT INTO medreturn (mrc_slno, mr_no, bmc_slno, mrc_cacr, mrc_taxonnet, mrd_da
 INSERT INTO medreturndetail (mrc_slno, mrn_slno, it_code, itc_batchno, detlqty, detlmrnamount, mrn_cgstper, mrn_cgstamt, mrn_sgstper, mrn_sgstamt) VALUES
     ('R2', 1, 'AMOX', 'A01', 1, 12.35, 6, -0.74, 6, -0.74);
 
+-- B6: a line with no sales tax; B7: 10 Amoxicillin, of which R3 takes 2 back with a 2.5% discount.
+INSERT INTO bill (bmc_slno, bm_no, bmc_billtype, phc_code, bmc_cacr, pt_no, hoc_ptname, doc_name, bmd_date) VALUES
+    ('B6', 'PB/006', 'OP', 'C1', 'C', 'PT600', 'lata iyer', 'Dr. Nair', '2026-12-06 10:00'),
+    ('B7', 'PB/007', 'OP', 'C1', 'C', 'PT700', 'gopal rao', 'Dr. Rao', '2026-12-07 10:00');
+INSERT INTO billdetail (bmc_slno, bdn_slno, it_code, itc_batchno, bdn_qty, bdn_retqty, bdn_amount, bmn_saletax) VALUES
+    ('B6', 1, 'AMOX', 'A01', 2, 0, 24.70, NULL),
+    ('B7', 1, 'AMOX', 'A01', 10, 2, 123.50, 0);
+INSERT INTO medreturn (mrc_slno, mr_no, bmc_slno, mrc_cacr, mrc_taxonnet, mrd_date) VALUES ('R3', 'MR/003', 'B7', 'C', 'N', '2026-12-08');
+INSERT INTO medreturndetail (mrc_slno, mrn_slno, it_code, itc_batchno, detlqty, detlmrnamount, mrn_disper) VALUES ('R3', 1, 'AMOX', 'A01', 2, 24.70, 2.5);
+
 INSERT INTO prescription VALUES
     ('B1', 1, '2026-12-01', '1-0-1', '5', 'After food', 1, '500', 'mg', 'Oral', 'सुबह-शाम', 'खाने के बाद'),
     ('B1', 2, '2026-12-01', '1-1-1', '7', 'Before food', 1, '250', 'mg', 'Oral', NULL, NULL);
