@@ -13,4 +13,10 @@ Public Module DosPrintPage
     Public Function PrintMedicineReturn(ByVal hospital As String, ByVal returnNo As String, Optional ByVal newBill As String = "N") As String
         Return Request("ReqType=BL_PrintMedicineReturn&HCode=" + hospital + "&MRCSLNO=" + returnNo + "&CounterName=Main&UserName=ANU&NewBill=" + newBill)
     End Function
+
+    ' The bill that remains after the return, printed after it when NewBill=Y.
+    Public Function PrintRemainingBill(ByVal hospital As String, ByVal returnNo As String) As String
+        Dim bills As String = PrintMedicineReturn(hospital, returnNo, "Y")
+        Return bills.Substring(bills.IndexOf("PHARMACY BILL"))
+    End Function
 End Module

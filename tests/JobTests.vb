@@ -29,8 +29,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub PrintMedicineReturnWithNewBillPrintsWhatRemainsOfTheBill()
-        Dim bills As String = PrintMedicineReturn("H1", "R1", "Y")
-        Dim remaining As String = bills.Substring(bills.IndexOf("PHARMACY BILL"))
+        Dim remaining As String = PrintRemainingBill("H1", "R1")
         Assert.Contains("Bill No. :PB/001", remaining)
         Assert.Contains("1  Paracetamol 500mg   P01       2027-08-31   150    25.00           37.50", remaining)
         Assert.Contains("2  Amoxicillin 250mg   A01       2028-01-31    30    12.35           37.05", remaining)

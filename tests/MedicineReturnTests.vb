@@ -3,8 +3,7 @@ Imports Xunit
 Public Class MedicineReturnTests
     <Fact>
     Public Sub RemainingBillEndsWithItsTotalAndAmountInWords()
-        Dim bills As String = PrintMedicineReturn("H1", "R1", "Y")
-        Dim remaining As String = bills.Substring(bills.IndexOf("PHARMACY BILL"))
+        Dim remaining As String = PrintRemainingBill("H1", "R1")
         ' 15 Paracetamol at 25.00 a strip of 10 and 3 Amoxicillin at 12.35.
         Assert.Contains("Total :            74.55", remaining)
         Assert.Contains("In words : Seventy Five Rupees only", remaining)
@@ -13,8 +12,7 @@ Public Class MedicineReturnTests
 
     <Fact>
     Public Sub RemainingBillTakesOffTheReturnsFractionalDiscount()
-        Dim bills As String = PrintMedicineReturn("H1", "R3", "Y")
-        Dim remaining As String = bills.Substring(bills.IndexOf("PHARMACY BILL"))
+        Dim remaining As String = PrintRemainingBill("H1", "R3")
         ' 8 Amoxicillin at 12.35 come to 98.80, less 2.5%.
         Assert.Contains("1  Amoxicillin 250mg   A01       2028-01-31    80    12.35           96.33", remaining)
         Assert.Contains("Total :            96.33", remaining)
