@@ -175,7 +175,7 @@ Public Class Pharmacy_DosPrint
                     End If
                     TotalRate = FormatNumber(Convert.ToDouble(Decimal.Add(Convert.ToDecimal(LooseAmount), Convert.ToDecimal(ItemLooseRate))) + Convert.ToDouble(dr("BDN_CGSTAMT")) + Convert.ToDouble(dr("BDN_SGSTAMT")) - Convert.ToDouble(dr("detdisamt")), DecimalPlaces)
                     DiscAmt = Convert.ToDouble(dr("detdisamt"))
-                    Dim vsaletaxenba As String = FormatNumber(IIf(IsDBNull(dr("BMN_SALETAX")), 0, dr("BMN_SALETAX").ToString()), DecimalPlaces)
+                    Dim vSaleTax As String = FormatNumber(IIf(IsDBNull(dr("BMN_SALETAX")), 0, dr("BMN_SALETAX").ToString()), DecimalPlaces)
                     Dim vitemamount As String = FormatNumber(IIf(IsDBNull(dr("ITN_MRP").ToString()), 0, dr("ITN_MRP").ToString()), DecimalPlaces)
                     Dim vitemcess As String = FormatNumber(IIf(IsDBNull(dr("bmn_cess").ToString()), 0, dr("bmn_cess").ToString()), DecimalPlaces)
                     Dim vCGSTPer As String = FormatNumber(IIf(IsDBNull(dr("BDN_CGSTPER").ToString()), 0, dr("BDN_CGSTPER").ToString()), DecimalPlaces)
@@ -622,16 +622,16 @@ Public Class Pharmacy_DosPrint
                         _counter = _counter + 1
                         _sLineno = _sLineno + 2
 
-                        Dim qtyy As Double = 0.0
+                        Dim qty As Double = 0.0
                         Dim looseqty As Double = 0.0
-                        qtyy = Convert.ToDouble(IIf(IsDBNull(dr1("BDN_QTY").ToString()), "", dr1("BDN_QTY").ToString())) - Convert.ToDouble(IIf(IsDBNull(dr1("BDN_RETQTY").ToString()), "", dr1("BDN_RETQTY").ToString()))
+                        qty = Convert.ToDouble(IIf(IsDBNull(dr1("BDN_QTY").ToString()), "", dr1("BDN_QTY").ToString())) - Convert.ToDouble(IIf(IsDBNull(dr1("BDN_RETQTY").ToString()), "", dr1("BDN_RETQTY").ToString()))
                         looseqty = Convert.ToDouble(IIf(IsDBNull(dr1("BDN_LOOSE").ToString()), "", dr1("BDN_LOOSE").ToString())) - Convert.ToDouble(IIf(IsDBNull(dr1("BDN_RETLOS").ToString()), "", dr1("BDN_RETLOS").ToString()))
 
-                        Dim diffrence As Object = dr1("BAL_QTY")
-                        Dim tablets_Qty As Object = Math.Truncate(diffrence)
-                        Dim packity As Object = diffrence - tablets_Qty
+                        Dim balanceQty As Object = dr1("BAL_QTY")
+                        Dim tablets_Qty As Object = Math.Truncate(balanceQty)
+                        Dim looseBalance As Object = balanceQty - tablets_Qty
 
-                        packity = Trim(packity.ToString()).Replace(".", "")
+                        looseBalance = Trim(looseBalance.ToString()).Replace(".", "")
                         If dr1("itc_mrpType") = "N" Then
                             ItemNetRate = FormatNumber(Convert.ToDouble(dr1("ITN_MRP")) * Convert.ToDouble(tablets_Qty), DecimalPlaces)
 
@@ -652,14 +652,14 @@ Public Class Pharmacy_DosPrint
                             breaksize = dr1("PBN_ITN_BREAKQTY")
                         End If
 
-                        If Convert.ToDecimal(packity) > 0 And dr1("PBC_ITC_BREAKABLE") = "Y" Then
+                        If Convert.ToDecimal(looseBalance) > 0 And dr1("PBC_ITC_BREAKABLE") = "Y" Then
                             If (dr1("itc_mrpType") = "N") Then
-                                ItemBreakRate = FormatNumber(Convert.ToDouble(dr1("ITN_MRP") / breaksize) * Convert.ToDouble(packity), DecimalPlaces)
+                                ItemBreakRate = FormatNumber(Convert.ToDouble(dr1("ITN_MRP") / breaksize) * Convert.ToDouble(looseBalance), DecimalPlaces)
                             ElseIf (dr1("itc_mrpType") = "B") Then
-                                ItemBreakRate = FormatNumber(Convert.ToDouble(dr1("ITN_MRP")) / Convert.ToDouble(dr1("box")) / Convert.ToDouble(dr1("pack")) / breaksize * Convert.ToDouble(packity.ToString()), DecimalPlaces)
+                                ItemBreakRate = FormatNumber(Convert.ToDouble(dr1("ITN_MRP")) / Convert.ToDouble(dr1("box")) / Convert.ToDouble(dr1("pack")) / breaksize * Convert.ToDouble(looseBalance.ToString()), DecimalPlaces)
 
                             Else
-                                ItemBreakRate = FormatNumber(Convert.ToDouble(dr1("ITN_MRP")) / Convert.ToDouble(dr1("pack")) * (Convert.ToDouble(packity.ToString()) / breaksize), DecimalPlaces)
+                                ItemBreakRate = FormatNumber(Convert.ToDouble(dr1("ITN_MRP")) / Convert.ToDouble(dr1("pack")) * (Convert.ToDouble(looseBalance.ToString()) / breaksize), DecimalPlaces)
 
                             End If
                         Else
@@ -682,18 +682,18 @@ Public Class Pharmacy_DosPrint
                             retDiscPer = IIf(IsDBNull(dtReturnTax.Rows(0).Item("MRN_DISPER")), 0, Convert.ToDecimal(dtReturnTax.Rows(0).Item("MRN_DISPER")))
                         End If
 
-                        Dim vsaletaxenba As Double = FormatNumber(IIf(IsDBNull(dr1("BMN_SALETAX")), "0".PadLeft(5), dr1("BMN_SALETAX")), DecimalPlaces) - FormatNumber(retSaleTax, DecimalPlaces)
+                        Dim vSaleTax As Double = FormatNumber(IIf(IsDBNull(dr1("BMN_SALETAX")), "0".PadLeft(5), dr1("BMN_SALETAX")), DecimalPlaces) - FormatNumber(retSaleTax, DecimalPlaces)
                         Dim vitemamount As String = FormatNumber(IIf(IsDBNull(dr1("ITN_MRP").ToString()), 0, dr1("ITN_MRP")), DecimalPlaces)
                         Dim vitemcess As Double = FormatNumber(IIf(IsDBNull(dr1("bmn_cess")), 0, dr1("bmn_cess")), DecimalPlaces) - FormatNumber(retCessAmt, DecimalPlaces)
-                        Dim AcAc As String = dr1("BMC_CACR").ToString()
+                        Dim vCacr As String = dr1("BMC_CACR").ToString()
                         Dim vCGSTPer As String = FormatNumber(IIf(IsDBNull(dr1("BDN_CGSTPER").ToString()), 0, dr1("BDN_CGSTPER").ToString()), DecimalPlaces)
                         Dim vCGSTAmt As String = FormatNumber(IIf(IsDBNull(dr1("BDN_CGSTAMT").ToString()), 0, dr1("BDN_CGSTAMT").ToString()), DecimalPlaces)
                         Dim vSGSTPer As String = FormatNumber(IIf(IsDBNull(dr1("BDN_SGSTPER").ToString()), 0, dr1("BDN_SGSTPER").ToString()), DecimalPlaces)
                         Dim vSGSTAmt As String = FormatNumber(IIf(IsDBNull(dr1("BDN_SGSTAMT").ToString()), 0, dr1("BDN_SGSTAMT").ToString()), DecimalPlaces)
                         Dim vTaxOnNet As Object = IIf(IsDBNull(dr1("BDC_TAXONNET").ToString()), "N", dr1("BDC_TAXONNET").ToString())
                         Dim vGST_TAmt As Decimal = Decimal.Add(Convert.ToDecimal(retCGSTAmt), Convert.ToDecimal(retSGSTAmt))
-                        Dim vRari As Object = IIf(IsDBNull(dr1("TXN_SALPER").ToString()), "0", dr1("TXN_SALPER").ToString())
-                        TotalNet_Amount = Decimal.Add(TotalNet_Amount, Convert.ToDecimal(vsaletaxenba))
+                        Dim vSalePer As Object = IIf(IsDBNull(dr1("TXN_SALPER").ToString()), "0", dr1("TXN_SALPER").ToString())
+                        TotalNet_Amount = Decimal.Add(TotalNet_Amount, Convert.ToDecimal(vSaleTax))
 
                         ltotal_amount = FormatNumber(Decimal.Add(ItemNetRate, ItemBreakRate).ToString().Replace(",", ""), DecimalPlaces)
                         lgross_amount = ltotal_amount
@@ -713,26 +713,26 @@ Public Class Pharmacy_DosPrint
 
                         End If
 
-                        Dim lrariroval As Decimal = 0.0
-                        If (AcAc = "I") Then
+                        Dim lSaleTaxAmt As Decimal = 0.0
+                        If (vCacr = "I") Then
                             If (PatIpOpMode = "Y") Then
 
                                 If vTaxOnNet = "Y" Then
                                     Dim somenet = ltotal_amount
-                                    lrariroval = somenet * Convert.ToDouble(vRari) / 100
+                                    lSaleTaxAmt = somenet * Convert.ToDouble(vSalePer) / 100
                                 Else
-                                    lrariroval = lgross_amount * Convert.ToDouble(vRari) / 100
+                                    lSaleTaxAmt = lgross_amount * Convert.ToDouble(vSalePer) / 100
                                 End If
                             Else
-                                lrariroval = 0.0
+                                lSaleTaxAmt = 0.0
 
                             End If
                         Else
                             If vTaxOnNet = "Y" Then
                                 Dim somenet = ltotal_amount
-                                lrariroval = somenet * Convert.ToDouble(vRari) / 100
+                                lSaleTaxAmt = somenet * Convert.ToDouble(vSalePer) / 100
                             Else
-                                lrariroval = lgross_amount * Convert.ToDouble(vRari) / 100
+                                lSaleTaxAmt = lgross_amount * Convert.ToDouble(vSalePer) / 100
                             End If
                         End If
 
@@ -746,9 +746,9 @@ Public Class Pharmacy_DosPrint
                             vSGSTAmt = 0
                         End If
 
-                        Dim ltotaAmountcess As Decimal = Decimal.Add(Convert.ToDecimal(vCGSTAmt), Convert.ToDecimal(vSGSTAmt))
+                        Dim lGSTAmt As Decimal = Decimal.Add(Convert.ToDecimal(vCGSTAmt), Convert.ToDecimal(vSGSTAmt))
 
-                        totalrate = FormatNumber(Convert.ToDouble(Decimal.Add(Decimal.Add(Convert.ToDecimal(ItemNetRate), Convert.ToDecimal(ItemBreakRate)), ltotaAmountcess)) - Convert.ToDouble(leachDisamt), DecimalPlaces)
+                        totalrate = FormatNumber(Convert.ToDouble(Decimal.Add(Decimal.Add(Convert.ToDecimal(ItemNetRate), Convert.ToDecimal(ItemBreakRate)), lGSTAmt)) - Convert.ToDouble(leachDisamt), DecimalPlaces)
                         totallinededuction = Decimal.Add(totallinededuction, totalrate)
 
                         Dim expirationDate As Object
@@ -762,11 +762,11 @@ Public Class Pharmacy_DosPrint
 
 
                         If IsGST = "Y" Then
-                            _build.AppendLine(_counter.ToString.PadRight(3) + IIf(IsDBNull(dr1("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr1("ITC_DESC").ToString(), 20).PadRight(20)) + qtyy.ToString().PadLeft(5) + looseqty.ToString().PadLeft(5) + vitemamount.Trim().PadLeft(10) + leachDisamt.ToString().PadLeft(11) + ltotal_amount.ToString().PadLeft(13) + vCGSTPer.ToString().PadLeft(8) + vCGSTAmt.ToString().PadLeft(10) + vSGSTPer.ToString().PadLeft(10) + vSGSTAmt.ToString().PadLeft(10))
+                            _build.AppendLine(_counter.ToString.PadRight(3) + IIf(IsDBNull(dr1("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr1("ITC_DESC").ToString(), 20).PadRight(20)) + qty.ToString().PadLeft(5) + looseqty.ToString().PadLeft(5) + vitemamount.Trim().PadLeft(10) + leachDisamt.ToString().PadLeft(11) + ltotal_amount.ToString().PadLeft(13) + vCGSTPer.ToString().PadLeft(8) + vCGSTAmt.ToString().PadLeft(10) + vSGSTPer.ToString().PadLeft(10) + vSGSTAmt.ToString().PadLeft(10))
                             _build.AppendLine("".PadRight(3) + "Batch:".PadRight(0) + IIf(IsDBNull(dr1("ITC_BATCHNO").ToString()), "".PadLeft(10), dr1("ITC_BATCHNO").ToString().Trim().PadRight(5)) + "Expiry:".PadLeft(3) + exp.PadRight(2))
 
                         Else
-                            _build.AppendLine(_counter.ToString.PadRight(3) + IIf(IsDBNull(dr1("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr1("ITC_DESC").ToString(), 20).PadRight(20)) + IIf(IsDBNull(dr1("ITC_BATCHNO").ToString()), "".PadRight(10), TrimData(dr1("ITC_BATCHNO").ToString(), 10).PadRight(10)) + IIf(IsDBNull(dr1("ITD_EXPDATE").ToString()), "".PadRight(10), dr1("ITD_EXPDATE").ToString().Trim().PadRight(10)) + qtyy.ToString().PadLeft(5) + looseqty.ToString().PadRight(5) + vitemamount.Trim().PadLeft(5) + " " + totalrate.ToString().PadLeft(15))
+                            _build.AppendLine(_counter.ToString.PadRight(3) + IIf(IsDBNull(dr1("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr1("ITC_DESC").ToString(), 20).PadRight(20)) + IIf(IsDBNull(dr1("ITC_BATCHNO").ToString()), "".PadRight(10), TrimData(dr1("ITC_BATCHNO").ToString(), 10).PadRight(10)) + IIf(IsDBNull(dr1("ITD_EXPDATE").ToString()), "".PadRight(10), dr1("ITD_EXPDATE").ToString().Trim().PadRight(10)) + qty.ToString().PadLeft(5) + looseqty.ToString().PadRight(5) + vitemamount.Trim().PadLeft(5) + " " + totalrate.ToString().PadLeft(15))
 
                         End If
 
