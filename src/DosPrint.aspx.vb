@@ -73,13 +73,13 @@ Public Class Pharmacy_DosPrint
         countername = Request("CounterName")
         Dim UserName As String = Request("UserName")
         Dim LooseDiscAmt As Decimal = 0.0
-        Dim TotalDiscAmt As Decimal = 0.0
+        Dim TotalGSTAmt As Decimal = 0.0
         Dim AmountAfterDisc As Decimal = 0.0
         Dim DiscAmt As Double = 0.0
         Dim ExciseTaxAmt As Decimal = 0.0
-        Dim TotalDiscount As Decimal = 0.0
-        Dim ItemLooseRate As Decimal = 0.0
-        Dim LooseAmount As Decimal = 0.0
+        Dim LineAmount As Decimal = 0.0
+        Dim ItemBreakRate As Decimal = 0.0
+        Dim ItemNetRate As Decimal = 0.0
         Dim TotalRate As Decimal = 0.0
         Dim slProcessCount1 As Integer = 0
         Dim pageno As Integer = 1
@@ -147,11 +147,11 @@ Public Class Pharmacy_DosPrint
                     counter = counter + 1
                     _slno = _slno + 2
                     If dr("itc_mrpType") = "N" Then
-                        LooseAmount = FormatNumber(Convert.ToDouble(dr("ITN_MRP")) * Convert.ToDouble(dr("BDN_QTY")), DecimalPlaces)
+                        ItemNetRate = FormatNumber(Convert.ToDouble(dr("ITN_MRP")) * Convert.ToDouble(dr("BDN_QTY")), DecimalPlaces)
                     ElseIf dr("itc_mrpType") = "B" Then
-                        LooseAmount = FormatNumber((Convert.ToDouble(dr("ITN_MRP")) / Convert.ToDouble(dr("ITN_PACK")) / Convert.ToDouble(dr("ITN_STRIP")) * Convert.ToDouble(dr("BDN_QTY").ToString())), DecimalPlaces)
+                        ItemNetRate = FormatNumber((Convert.ToDouble(dr("ITN_MRP")) / Convert.ToDouble(dr("ITN_PACK")) / Convert.ToDouble(dr("ITN_STRIP")) * Convert.ToDouble(dr("BDN_QTY").ToString())), DecimalPlaces)
                     Else
-                        LooseAmount = FormatNumber((Convert.ToDouble(dr("ITN_MRP")) / Convert.ToDouble(dr("ITN_STRIP")) * Convert.ToDouble(dr("BDN_QTY").ToString())), DecimalPlaces)
+                        ItemNetRate = FormatNumber((Convert.ToDouble(dr("ITN_MRP")) / Convert.ToDouble(dr("ITN_STRIP")) * Convert.ToDouble(dr("BDN_QTY").ToString())), DecimalPlaces)
                     End If
 
                     Dim breaksize As Integer = 0
@@ -164,16 +164,16 @@ Public Class Pharmacy_DosPrint
                     End If
                     If dr("BDN_LOOSE") <> "0" And dr("PBC_ITC_BREAKABLE") = "Y" Then
                         If dr("itc_mrpType") = "N" Then
-                            ItemLooseRate = FormatNumber(Convert.ToDouble(dr("ITN_MRP") / breaksize) * Convert.ToDouble(dr("BDN_LOOSE")), DecimalPlaces)
+                            ItemBreakRate = FormatNumber(Convert.ToDouble(dr("ITN_MRP") / breaksize) * Convert.ToDouble(dr("BDN_LOOSE")), DecimalPlaces)
                         ElseIf dr("itc_mrpType") = "B" Then
-                            ItemLooseRate = FormatNumber((Convert.ToDouble(dr("ITN_MRP")) / Convert.ToDouble(dr("ITN_PACK")) / Convert.ToDouble(dr("ITN_STRIP")) / breaksize * Convert.ToDouble(dr("BDN_LOOSE").ToString())), DecimalPlaces)
+                            ItemBreakRate = FormatNumber((Convert.ToDouble(dr("ITN_MRP")) / Convert.ToDouble(dr("ITN_PACK")) / Convert.ToDouble(dr("ITN_STRIP")) / breaksize * Convert.ToDouble(dr("BDN_LOOSE").ToString())), DecimalPlaces)
                         Else
-                            ItemLooseRate = FormatNumber((Convert.ToDouble(dr("ITN_MRP")) / Convert.ToDouble(dr("ITN_STRIP")) * Convert.ToDouble(dr("BDN_LOOSE").ToString()) / breaksize), DecimalPlaces)
+                            ItemBreakRate = FormatNumber((Convert.ToDouble(dr("ITN_MRP")) / Convert.ToDouble(dr("ITN_STRIP")) * Convert.ToDouble(dr("BDN_LOOSE").ToString()) / breaksize), DecimalPlaces)
                         End If
                     Else
-                        ItemLooseRate = 0
+                        ItemBreakRate = 0
                     End If
-                    TotalRate = FormatNumber(Convert.ToDouble(Decimal.Add(Convert.ToDecimal(LooseAmount), Convert.ToDecimal(ItemLooseRate))) + Convert.ToDouble(dr("BDN_CGSTAMT")) + Convert.ToDouble(dr("BDN_SGSTAMT")) - Convert.ToDouble(dr("detdisamt")), DecimalPlaces)
+                    TotalRate = FormatNumber(Convert.ToDouble(Decimal.Add(Convert.ToDecimal(ItemNetRate), Convert.ToDecimal(ItemBreakRate))) + Convert.ToDouble(dr("BDN_CGSTAMT")) + Convert.ToDouble(dr("BDN_SGSTAMT")) - Convert.ToDouble(dr("detdisamt")), DecimalPlaces)
                     DiscAmt = Convert.ToDouble(dr("detdisamt"))
                     Dim vSaleTax As String = FormatNumber(IIf(IsDBNull(dr("BMN_SALETAX")), 0, dr("BMN_SALETAX").ToString()), DecimalPlaces)
                     Dim vitemamount As String = FormatNumber(IIf(IsDBNull(dr("ITN_MRP").ToString()), 0, dr("ITN_MRP").ToString()), DecimalPlaces)
@@ -185,12 +185,12 @@ Public Class Pharmacy_DosPrint
                     Dim vTaxOnNet As Object = IIf(IsDBNull(dr("BDC_TAXONNET").ToString()), 0, dr("BDC_TAXONNET").ToString())
                     If strIsGSTEnabled = "Y" Then
                         If vTaxOnNet = "Y" Then
-                            TotalDiscount = FormatNumber(Convert.ToDouble(dr("BDN_AMOUNT")), DecimalPlaces)
+                            LineAmount = FormatNumber(Convert.ToDouble(dr("BDN_AMOUNT")), DecimalPlaces)
                         Else
-                            TotalDiscount = FormatNumber(Decimal.Add(Convert.ToDecimal(LooseAmount), Convert.ToDecimal(ItemLooseRate)), DecimalPlaces)
+                            LineAmount = FormatNumber(Decimal.Add(Convert.ToDecimal(ItemNetRate), Convert.ToDecimal(ItemBreakRate)), DecimalPlaces)
                         End If
                     Else
-                        TotalDiscount = Convert.ToDouble(dr("BDN_AMOUNT"))
+                        LineAmount = Convert.ToDouble(dr("BDN_AMOUNT"))
                     End If
 
                     Dim expirationDate As Object
@@ -203,20 +203,20 @@ Public Class Pharmacy_DosPrint
                     End If
 
                     If strIsGSTEnabled = "Y" Then
-                        _build.AppendLine(counter.ToString.PadRight(3) + IIf(IsDBNull(dr("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr("ITC_DESC").ToString(), 20).PadRight(20)) + IIf(IsDBNull(dr("BDN_QTY").ToString()), "".PadRight(5), dr("BDN_QTY").ToString().PadLeft(5)) + IIf(IsDBNull(dr("BDN_LOOSE").ToString()), "".PadRight(5), dr("BDN_LOOSE").ToString().PadLeft(5)) + vitemamount.Trim().PadLeft(10) + DiscAmt.ToString().PadLeft(11) + TotalDiscount.ToString().PadLeft(13) + vCGSTPer.ToString().PadLeft(8) + vCGSTAmt.ToString().PadLeft(10) + vSGSTPer.ToString().PadLeft(10) + vSGSTAmt.ToString().PadLeft(10))
+                        _build.AppendLine(counter.ToString.PadRight(3) + IIf(IsDBNull(dr("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr("ITC_DESC").ToString(), 20).PadRight(20)) + IIf(IsDBNull(dr("BDN_QTY").ToString()), "".PadRight(5), dr("BDN_QTY").ToString().PadLeft(5)) + IIf(IsDBNull(dr("BDN_LOOSE").ToString()), "".PadRight(5), dr("BDN_LOOSE").ToString().PadLeft(5)) + vitemamount.Trim().PadLeft(10) + DiscAmt.ToString().PadLeft(11) + LineAmount.ToString().PadLeft(13) + vCGSTPer.ToString().PadLeft(8) + vCGSTAmt.ToString().PadLeft(10) + vSGSTPer.ToString().PadLeft(10) + vSGSTAmt.ToString().PadLeft(10))
                         _build.AppendLine("".PadRight(3) + "Batch:".PadRight(0) + IIf(IsDBNull(dr("ITC_BATCHNO").ToString()), "".PadLeft(10), dr("ITC_BATCHNO").ToString().Trim().PadRight(5)) + "Expiry:".PadLeft(3) + exp.PadRight(3))
                     Else
-                        _build.AppendLine(counter.ToString.PadRight(3) + IIf(IsDBNull(dr("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr("ITC_DESC").ToString(), 20).PadRight(20)) + IIf(IsDBNull(dr("ITC_BATCHNO").ToString()), "".PadRight(10), dr("ITC_BATCHNO").ToString().Trim().PadRight(10)) + IIf(IsDBNull(dr("ITD_EXPDATE").ToString()), "".PadRight(10), dr("ITD_EXPDATE").ToString().Trim().PadRight(10)) + IIf(IsDBNull(dr("BDN_QTY").ToString()), "".PadRight(5), dr("BDN_QTY").ToString().PadLeft(5)) + IIf(IsDBNull(dr("BDN_LOOSE").ToString()), "".PadRight(5), dr("BDN_LOOSE").ToString().PadLeft(5)) + vitemamount.Trim().PadLeft(9) + " " + TotalDiscount.ToString().PadLeft(13))
+                        _build.AppendLine(counter.ToString.PadRight(3) + IIf(IsDBNull(dr("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr("ITC_DESC").ToString(), 20).PadRight(20)) + IIf(IsDBNull(dr("ITC_BATCHNO").ToString()), "".PadRight(10), dr("ITC_BATCHNO").ToString().Trim().PadRight(10)) + IIf(IsDBNull(dr("ITD_EXPDATE").ToString()), "".PadRight(10), dr("ITD_EXPDATE").ToString().Trim().PadRight(10)) + IIf(IsDBNull(dr("BDN_QTY").ToString()), "".PadRight(5), dr("BDN_QTY").ToString().PadLeft(5)) + IIf(IsDBNull(dr("BDN_LOOSE").ToString()), "".PadRight(5), dr("BDN_LOOSE").ToString().PadLeft(5)) + vitemamount.Trim().PadLeft(9) + " " + LineAmount.ToString().PadLeft(13))
 
                     End If
                     If strIsGSTEnabled = "Y" Then
-                        AmountAfterDisc = AmountAfterDisc + TotalDiscount + vCGSTAmt + vSGSTAmt
+                        AmountAfterDisc = AmountAfterDisc + LineAmount + vCGSTAmt + vSGSTAmt
                     Else
-                        AmountAfterDisc = AmountAfterDisc + TotalDiscount
+                        AmountAfterDisc = AmountAfterDisc + LineAmount
                     End If
 
 
-                    TotalDiscAmt = Decimal.Add(TotalDiscAmt, Decimal.Add(Convert.ToDecimal(vCGSTAmt), Convert.ToDecimal(vSGSTAmt)))
+                    TotalGSTAmt = Decimal.Add(TotalGSTAmt, Decimal.Add(Convert.ToDecimal(vCGSTAmt), Convert.ToDecimal(vSGSTAmt)))
                     ExciseTaxAmt = ExciseTaxAmt + vitemcess
                     LooseDiscAmt = LooseDiscAmt + Convert.ToDouble(dr("detdisamt"))
                     If Not _dt.Rows.Count = counter And _slno = 6 Then
@@ -268,7 +268,7 @@ Public Class Pharmacy_DosPrint
 
                         If strIsGSTEnabled = "Y" Then
                             _build.AppendLine("-------------------------------------------------------------------------------------------------------------")
-                            _build.AppendLine("".PadLeft(20) + "".PadLeft(6) + "Total Amount(Tax.amt+GST) : ".PadLeft(14) + FormatNumber(AmountAfterDisc, DecimalPlaces).PadLeft(13) + "".PadLeft(6) + "GST(CGST+SGST) : ".PadLeft(20) + TotalDiscAmt.ToString().PadLeft(12))
+                            _build.AppendLine("".PadLeft(20) + "".PadLeft(6) + "Total Amount(Tax.amt+GST) : ".PadLeft(14) + FormatNumber(AmountAfterDisc, DecimalPlaces).PadLeft(13) + "".PadLeft(6) + "GST(CGST+SGST) : ".PadLeft(20) + TotalGSTAmt.ToString().PadLeft(12))
                         Else
 
                             _build.AppendLine("-------------------------------------------------------------------------------------------------------------")
@@ -329,21 +329,21 @@ Public Class Pharmacy_DosPrint
         Dim ObjMedicineBll As New MedicineReturnBLL
         Dim _dtMedicineBll As New DataTable
         Dim _build As New Text.StringBuilder()
-        Dim _CMRNO As String = ""
+        Dim _sBmcSlno As String = ""
         Dim _counter As Integer
         Dim _countername As String
         Dim _p As Integer
         Dim _slno As Integer
         Dim _sLineno As Integer = 0
         Dim _sMRCSlno As String
-        Dim _item_name As Integer = 0
+        Dim _lineCount As Integer = 0
 
         Dim _ExciseTaxAmt As Decimal = 0.0
-        Dim _TotalDiscount As Decimal = 0.0
-        Dim _DiscAmt As Decimal = 0.0
+        Dim _TotalGSTAmt As Decimal = 0.0
+        Dim _LineAmount As Decimal = 0.0
         Dim _TotalRate As Decimal = 0.0
         Dim slProcessCount1 As Integer = 0
-        Dim slmcounter As Integer = 1
+        Dim _pageno As Integer = 1
 
         Dim slcount As Integer = 0
         Try
@@ -354,13 +354,13 @@ Public Class Pharmacy_DosPrint
 
             _dtMedicineBll = ObjMedicineBll.GetMedicineReturnDetailsForPrint(_sMRCSlno)
             Dim _dt As New DataTable
-            Dim _Company_Details As String = ""
+            Dim GSTValue As String = ""
             Dim IsGST As String = "N"
             Dim PatIpOpMode As String = "N"
             _dt = ObjMedicineBll.GetMultiHospitalDetails(Session("HoCode"))
             If _dt.Rows.Count > 0 Then
                 IsGST = _dt.Rows(0).Item("MHC_GST").ToString()
-                _Company_Details = _dt.Rows(0).Item("MHC_GSTIN").ToString()
+                GSTValue = _dt.Rows(0).Item("MHC_GSTIN").ToString()
                 PatIpOpMode = IIf(IsDBNull(_dt.Rows(0).Item("MHC_PHTAXCALCINPATIENTMODE")), "N", _dt.Rows(0).Item("MHC_PHTAXCALCINPATIENTMODE"))
 
             End If
@@ -377,7 +377,7 @@ Public Class Pharmacy_DosPrint
                     Cacr = " " + "(Complimentary)"
                 End If
 
-                _CMRNO = _dtMedicineBll.Rows(0).Item("bmc_slno").ToString()
+                _sBmcSlno = _dtMedicineBll.Rows(0).Item("bmc_slno").ToString()
                 For lineno As Integer = 1 To lineBackward
                     _build.AppendLine(Chr(27) + "j" + "1")
                 Next
@@ -386,7 +386,7 @@ Public Class Pharmacy_DosPrint
                 _build.AppendLine(Space(25) + Chr(27) + "E" + Chr(27) + "W1MEDICINE RETURN BILL" + Cacr + Chr(27) + "F" + Chr(27) + "W0" + Space(20))
 
                 If IsGST = "Y" Then
-                    _build.AppendLine("Patient Name ".PadRight(13) + ":" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString()), "".PadRight(20), _dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString().Trim().PadRight(20)) + "GSTIN :" + _Company_Details.PadRight(20) + "Bill No. :" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("MR_NO").ToString()), "".PadRight(26), _dtMedicineBll.Rows(0).Item("MR_NO").ToString().PadRight(26)))
+                    _build.AppendLine("Patient Name ".PadRight(13) + ":" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString()), "".PadRight(20), _dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString().Trim().PadRight(20)) + "GSTIN :" + GSTValue.PadRight(20) + "Bill No. :" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("MR_NO").ToString()), "".PadRight(26), _dtMedicineBll.Rows(0).Item("MR_NO").ToString().PadRight(26)))
                 Else
                     _build.AppendLine("Patient Name ".PadRight(13) + ":" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString()), "".PadRight(16), _dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString().Trim().PadRight(16)) + "".PadRight(30) + "Bill No. :" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("MR_NO").ToString()), "".PadRight(26), _dtMedicineBll.Rows(0).Item("MR_NO").ToString().PadRight(26)))
                 End If
@@ -422,7 +422,7 @@ Public Class Pharmacy_DosPrint
                     If Convert.ToDecimal(sgstamt) < 0 Then
                         sgstamt = 0
                     End If
-                    Dim Ntotal As Decimal = Decimal.Add(Decimal.Add(_DiscAmt, Convert.ToDecimal(cgstamt)), Convert.ToDecimal(sgstamt))
+                    Dim Ntotal As Decimal = Decimal.Add(Decimal.Add(_LineAmount, Convert.ToDecimal(cgstamt)), Convert.ToDecimal(sgstamt))
                     Dim detldisamt As Object = IIf(IsDBNull(dr("detldiscamt").ToString()), FormatNumber(0, DecimalPlaces), dr("detldiscamt").ToString())
                     Dim expirationDate As Object = IIf(IsDBNull(dr("ITD_EXPDATE").ToString()), "", dr("ITD_EXPDATE").ToString().Trim())
                     Dim TaxOnNet As Object = IIf(IsDBNull(dr("MRC_TAXONNET").ToString()), "N", dr("MRC_TAXONNET").ToString())
@@ -430,11 +430,11 @@ Public Class Pharmacy_DosPrint
                     Dim Gnettotal As Decimal = 0.0
 
                     If IsGST = "Y" Then
-                        _DiscAmt = Convert.ToDecimal(detlmrnamount)
-                        Gnettotal = Decimal.Add(Decimal.Add(Convert.ToDecimal(_DiscAmt), Convert.ToDecimal(cgstamt)), Convert.ToDecimal(sgstamt))
+                        _LineAmount = Convert.ToDecimal(detlmrnamount)
+                        Gnettotal = Decimal.Add(Decimal.Add(Convert.ToDecimal(_LineAmount), Convert.ToDecimal(cgstamt)), Convert.ToDecimal(sgstamt))
                     Else
-                        _DiscAmt = detlmrnamount
-                        Gnettotal = _DiscAmt
+                        _LineAmount = detlmrnamount
+                        Gnettotal = _LineAmount
 
 
                     End If
@@ -446,28 +446,28 @@ Public Class Pharmacy_DosPrint
                         exp = mon + "/" + yr
                     End If
                     If IsGST = "Y" Then
-                        _build.AppendLine(_counter.ToString.PadRight(3) + IIf(IsDBNull(dr("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr("ITC_DESC").ToString(), 20).PadRight(20)) + IIf(IsDBNull(dr("detlqty").ToString()), "".PadRight(5), dr("detlqty").ToString().PadLeft(5)) + IIf(IsDBNull(dr("detlLoose").ToString()), "".PadRight(5), dr("detlLoose").ToString().PadLeft(5)) + itemamount.Trim().PadLeft(10) + detldisamt.ToString().PadLeft(11) + _DiscAmt.ToString().PadLeft(13) + cgstper.ToString().PadLeft(8) + cgstamt.ToString().PadLeft(10) + sgstper.ToString().PadLeft(10) + sgstamt.ToString().PadLeft(10))
+                        _build.AppendLine(_counter.ToString.PadRight(3) + IIf(IsDBNull(dr("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr("ITC_DESC").ToString(), 20).PadRight(20)) + IIf(IsDBNull(dr("detlqty").ToString()), "".PadRight(5), dr("detlqty").ToString().PadLeft(5)) + IIf(IsDBNull(dr("detlLoose").ToString()), "".PadRight(5), dr("detlLoose").ToString().PadLeft(5)) + itemamount.Trim().PadLeft(10) + detldisamt.ToString().PadLeft(11) + _LineAmount.ToString().PadLeft(13) + cgstper.ToString().PadLeft(8) + cgstamt.ToString().PadLeft(10) + sgstper.ToString().PadLeft(10) + sgstamt.ToString().PadLeft(10))
                         _build.AppendLine("".PadRight(3) + "Batch:".PadRight(0) + IIf(IsDBNull(dr("ITC_BATCHNO").ToString()), "".PadLeft(10), dr("ITC_BATCHNO").ToString().Trim().PadRight(5)) + "Expiry:".PadLeft(3) + exp.PadRight(3))
                     Else
-                        _build.AppendLine(_counter.ToString.PadRight(3) + IIf(IsDBNull(dr("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr("ITC_DESC").ToString(), 20).PadRight(20)) + IIf(IsDBNull(dr("ITC_BATCHNO").ToString()), "".PadRight(10), dr("ITC_BATCHNO").ToString().Trim().PadRight(10)) + IIf(IsDBNull(dr("ITD_EXPDATE").ToString()), "".PadRight(10), dr("ITD_EXPDATE").ToString().Trim().PadRight(10)) + IIf(IsDBNull(dr("detlqty").ToString()), "".PadRight(5), dr("detlqty").ToString().PadLeft(5)) + IIf(IsDBNull(dr("detlLoose").ToString()), "".PadRight(5), dr("detlLoose").ToString().PadLeft(5)) + itemamount.Trim().PadLeft(7) + " " + _DiscAmt.ToString().PadLeft(15))
+                        _build.AppendLine(_counter.ToString.PadRight(3) + IIf(IsDBNull(dr("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr("ITC_DESC").ToString(), 20).PadRight(20)) + IIf(IsDBNull(dr("ITC_BATCHNO").ToString()), "".PadRight(10), dr("ITC_BATCHNO").ToString().Trim().PadRight(10)) + IIf(IsDBNull(dr("ITD_EXPDATE").ToString()), "".PadRight(10), dr("ITD_EXPDATE").ToString().Trim().PadRight(10)) + IIf(IsDBNull(dr("detlqty").ToString()), "".PadRight(5), dr("detlqty").ToString().PadLeft(5)) + IIf(IsDBNull(dr("detlLoose").ToString()), "".PadRight(5), dr("detlLoose").ToString().PadLeft(5)) + itemamount.Trim().PadLeft(7) + " " + _LineAmount.ToString().PadLeft(15))
                     End If
-                    _TotalDiscount = Decimal.Add(_TotalDiscount, Decimal.Add(Convert.ToDecimal(cgstamt), Convert.ToDecimal(sgstamt)))
+                    _TotalGSTAmt = Decimal.Add(_TotalGSTAmt, Decimal.Add(Convert.ToDecimal(cgstamt), Convert.ToDecimal(sgstamt)))
                     Total_Amount = Decimal.Add(Total_Amount, Gnettotal)
                     _ExciseTaxAmt = _ExciseTaxAmt + itemcess
 
                     If Not _dtMedicineBll.Rows.Count = _counter And _slno = 6 Then
-                        slmcounter += 1
-                        _build.AppendLine("".ToString().PadRight(30) + "    " + "To be Continued ..." + "Page " & slmcounter & "  ".PadRight(40) + "".PadRight(30))
+                        _pageno += 1
+                        _build.AppendLine("".ToString().PadRight(30) + "    " + "To be Continued ..." + "Page " & _pageno & "  ".PadRight(40) + "".PadRight(30))
                         _build.AppendLine("")
 
                     End If
 
                     If _dtMedicineBll.Rows.Count = _counter And _slno <= 2 Then
                         slProcessCount1 = 1
-                        _item_name = _slno
+                        _lineCount = _slno
                     ElseIf _dtMedicineBll.Rows.Count = _counter And _slno > 2 Then
-                        _item_name = _slno
-                        For _item_name = _slno To 6
+                        _lineCount = _slno
+                        For _lineCount = _slno To 6
                             _build.AppendLine("")
 
                         Next
@@ -485,7 +485,7 @@ Public Class Pharmacy_DosPrint
                         Next
                         _build.AppendLine("".ToString().PadRight(30) + "       Continued ... ".PadRight(40) + "".PadRight(30))
                         If IsGST = "Y" Then
-                            _build.AppendLine("Patient Name ".PadRight(13) + ":" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString()), "".PadRight(20), _dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString().Trim().PadRight(20)) + "GSTIN :" + _Company_Details.PadRight(20) + "Bill No. :" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("BM_NO").ToString()), "".PadRight(26), _dtMedicineBll.Rows(0).Item("BM_NO").ToString().PadRight(26)))
+                            _build.AppendLine("Patient Name ".PadRight(13) + ":" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString()), "".PadRight(20), _dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString().Trim().PadRight(20)) + "GSTIN :" + GSTValue.PadRight(20) + "Bill No. :" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("BM_NO").ToString()), "".PadRight(26), _dtMedicineBll.Rows(0).Item("BM_NO").ToString().PadRight(26)))
                         Else
                             _build.AppendLine("Patient Name ".PadRight(13) + ":" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString()), "".PadRight(16), _dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString().Trim().PadRight(16)) + "".PadRight(30) + "Bill No. :" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("BM_NO").ToString()), "".PadRight(26), _dtMedicineBll.Rows(0).Item("BM_NO").ToString().PadRight(26)))
                         End If
@@ -506,7 +506,7 @@ Public Class Pharmacy_DosPrint
                     If slProcessCount1 = 1 Then
                         If IsGST = "Y" Then
                             _build.AppendLine("-------------------------------------------------------------------------------------------------------------")
-                            _build.AppendLine("".PadLeft(20) + "".PadLeft(6) + "Total Amount(Tax.amt+GST) : ".PadLeft(14) + FormatNumber(Total_Amount, DecimalPlaces).PadLeft(13) + "".PadLeft(6) + "GST(CGST+SGST) : ".PadLeft(20) + _TotalDiscount.ToString().PadLeft(12))
+                            _build.AppendLine("".PadLeft(20) + "".PadLeft(6) + "Total Amount(Tax.amt+GST) : ".PadLeft(14) + FormatNumber(Total_Amount, DecimalPlaces).PadLeft(13) + "".PadLeft(6) + "GST(CGST+SGST) : ".PadLeft(20) + _TotalGSTAmt.ToString().PadLeft(12))
                         Else
                             _build.AppendLine("-------------------------------------------------------------------------------------------------------------")
                             _build.AppendLine("".PadLeft(40) + "Total : ".PadLeft(20) + FormatNumber(Total_Amount, DecimalPlaces).PadLeft(16))
@@ -534,7 +534,7 @@ Public Class Pharmacy_DosPrint
                         End If
 
                         Dim slLineIteration1 As Integer = 0
-                        slLineIteration1 = 14 - (_item_name + 5 + 5)
+                        slLineIteration1 = 14 - (_lineCount + 5 + 5)
                         slLineIteration1 = slLineIteration1 + 2
                         For slLineIteration1 = 1 To slLineIteration1
                             _build.AppendLine("")
@@ -543,7 +543,7 @@ Public Class Pharmacy_DosPrint
                     End If
 
                     If _slno = 0 Then
-                        _item_name = 0
+                        _lineCount = 0
 
                     End If
 
@@ -560,7 +560,7 @@ Public Class Pharmacy_DosPrint
 
             If Request("NewBill") = "Y" Then
                 Dim billdata As New DataTable
-                billdata = ObjMedicineBll.GetMedicineReturnSplitBill(_CMRNO)
+                billdata = ObjMedicineBll.GetMedicineReturnSplitBill(_sBmcSlno)
                 If (billdata.Rows.Count > 0) Then
                     Dim dtheaddetails As New DataTable
                     Dim billcounter As Integer = 0
@@ -589,7 +589,7 @@ Public Class Pharmacy_DosPrint
 
                     _TotalRate = 0.0
                     _ExciseTaxAmt = 0.0
-                    _TotalDiscount = 0.0
+                    _TotalGSTAmt = 0.0
                     totallinededuction = 0.0
 
                     For pageno = 1 To 6
@@ -599,7 +599,7 @@ Public Class Pharmacy_DosPrint
                     _build.AppendLine("Tin No : " + _dtMedicineBll.Rows(0).Item("PHC_TINNUMBER").ToString() + Space(25) + Chr(27) + "E" + Chr(27) + "W1PHARMACY BILL" + Cacr + IIf(countervalue > 1, "(Duplicate)", "") + Chr(27) + "F" + Chr(27) + "W0" + Space(20))
                     If IsGST = "Y" Then
 
-                        _build.AppendLine("Patient Name ".PadRight(13) + ":" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString()), "".PadRight(20), _dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString().Trim().PadRight(20)) + "GSTIN :" + _Company_Details.PadRight(20) + "Bill No. :" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("BM_NO").ToString()), "".PadRight(26), _dtMedicineBll.Rows(0).Item("BM_NO").ToString().PadRight(26)))
+                        _build.AppendLine("Patient Name ".PadRight(13) + ":" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString()), "".PadRight(20), _dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString().Trim().PadRight(20)) + "GSTIN :" + GSTValue.PadRight(20) + "Bill No. :" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("BM_NO").ToString()), "".PadRight(26), _dtMedicineBll.Rows(0).Item("BM_NO").ToString().PadRight(26)))
                     Else
                         _build.AppendLine("Patient Name ".PadRight(13) + ":" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString()), "".PadRight(16), _dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString().Trim().PadRight(16)) + "".PadRight(30) + "Bill No. :" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("BM_NO").ToString()), "".PadRight(26), _dtMedicineBll.Rows(0).Item("BM_NO").ToString().PadRight(26)))
                     End If
@@ -771,12 +771,12 @@ Public Class Pharmacy_DosPrint
                         End If
 
                         _TotalRate = Decimal.Add(Decimal.Add(_TotalRate, ltotal_amount), Decimal.Add(Convert.ToDecimal(vCGSTAmt), Convert.ToDecimal(vSGSTAmt)))
-                        _TotalDiscount = Decimal.Add(_TotalDiscount, Decimal.Add(Convert.ToDecimal(vCGSTAmt), Convert.ToDecimal(vSGSTAmt)))
+                        _TotalGSTAmt = Decimal.Add(_TotalGSTAmt, Decimal.Add(Convert.ToDecimal(vCGSTAmt), Convert.ToDecimal(vSGSTAmt)))
                         _ExciseTaxAmt = _ExciseTaxAmt + vitemcess
                         DiscAmt = DiscAmt + Convert.ToDouble(dr1("detdisamt"))
                         If Not billdata.Rows.Count = billcounter And _sLineno = 6 Then
-                            slmcounter += 1
-                            _build.AppendLine("".ToString().PadRight(30) + "    " + "To be Continued ..." + "Page " & slmcounter & "  ".PadRight(40) + "".PadRight(30))
+                            _pageno += 1
+                            _build.AppendLine("".ToString().PadRight(30) + "    " + "To be Continued ..." + "Page " & _pageno & "  ".PadRight(40) + "".PadRight(30))
                             _build.AppendLine("")
                         End If
                         If billdata.Rows.Count = billcounter And _sLineno <= 2 Then
@@ -804,7 +804,7 @@ Public Class Pharmacy_DosPrint
                             _build.AppendLine("".ToString().PadRight(30) + "       Continued ... ".PadRight(40) + "".PadRight(30))
 
                             If IsGST = "Y" Then
-                                _build.AppendLine("Patient Name ".PadRight(13) + ":" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString()), "".PadRight(20), _dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString().Trim().PadRight(20)) + "GSTIN :" + _Company_Details.PadRight(20) + "Bill No. :" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("BM_NO").ToString()), "".PadRight(26), _dtMedicineBll.Rows(0).Item("BM_NO").ToString().PadRight(26)))
+                                _build.AppendLine("Patient Name ".PadRight(13) + ":" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString()), "".PadRight(20), _dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString().Trim().PadRight(20)) + "GSTIN :" + GSTValue.PadRight(20) + "Bill No. :" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("BM_NO").ToString()), "".PadRight(26), _dtMedicineBll.Rows(0).Item("BM_NO").ToString().PadRight(26)))
                             Else
                                 _build.AppendLine("Patient Name ".PadRight(13) + ":" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString()), "".PadRight(16), _dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString().Trim().PadRight(16)) + "".PadRight(30) + "Bill No. :" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("BM_NO").ToString()), "".PadRight(26), _dtMedicineBll.Rows(0).Item("BM_NO").ToString().PadRight(26)))
                             End If
@@ -832,7 +832,7 @@ Public Class Pharmacy_DosPrint
 
                             If IsGST = "Y" Then
                                 _build.AppendLine("-------------------------------------------------------------------------------------------------------------")
-                                _build.AppendLine("".PadLeft(20) + "".PadLeft(6) + "Total Amount(Tax.amt+GST) : ".PadLeft(14) + FormatNumber(_TotalRate, DecimalPlaces).PadLeft(13) + "".PadLeft(6) + "GST(CGST+SGST) : ".PadLeft(20) + _TotalDiscount.ToString().PadLeft(12))
+                                _build.AppendLine("".PadLeft(20) + "".PadLeft(6) + "Total Amount(Tax.amt+GST) : ".PadLeft(14) + FormatNumber(_TotalRate, DecimalPlaces).PadLeft(13) + "".PadLeft(6) + "GST(CGST+SGST) : ".PadLeft(20) + _TotalGSTAmt.ToString().PadLeft(12))
                             Else
 
                                 _build.AppendLine("-------------------------------------------------------------------------------------------------------------")
