@@ -39,8 +39,6 @@ Public Class Pharmacy_DosPrint
 
         ElseIf sButton = "BLIns_PrintBill" Then
             PrintBill()
-        ElseIf sButton = "BL_PrintSettledBill" Then
-            PrintBill()
         ElseIf sButton = "BLIns_PrintSettledBill" Then
             PrintBill()
 
@@ -173,7 +171,7 @@ Public Class Pharmacy_DosPrint
                     Else
                         ItemBreakRate = 0
                     End If
-                    TotalRate = FormatNumber(Convert.ToDouble(Decimal.Add(Convert.ToDecimal(ItemNetRate), Convert.ToDecimal(ItemBreakRate))) + Convert.ToDouble(dr("BDN_CGSTAMT")) + Convert.ToDouble(dr("BDN_SGSTAMT")) - Convert.ToDouble(dr("detdisamt")), DecimalPlaces)
+                    TotalRate = FormatNumber(Convert.ToDouble(Decimal.Add(ItemNetRate, ItemBreakRate)) + Convert.ToDouble(dr("BDN_CGSTAMT")) + Convert.ToDouble(dr("BDN_SGSTAMT")) - Convert.ToDouble(dr("detdisamt")), DecimalPlaces)
                     DiscAmt = Convert.ToDouble(dr("detdisamt"))
                     Dim vSaleTax As String = FormatNumber(IIf(IsDBNull(dr("BMN_SALETAX")), 0, dr("BMN_SALETAX").ToString()), DecimalPlaces)
                     Dim vitemamount As String = FormatNumber(IIf(IsDBNull(dr("ITN_MRP").ToString()), 0, dr("ITN_MRP").ToString()), DecimalPlaces)
@@ -187,7 +185,7 @@ Public Class Pharmacy_DosPrint
                         If vTaxOnNet = "Y" Then
                             LineAmount = FormatNumber(Convert.ToDouble(dr("BDN_AMOUNT")), DecimalPlaces)
                         Else
-                            LineAmount = FormatNumber(Decimal.Add(Convert.ToDecimal(ItemNetRate), Convert.ToDecimal(ItemBreakRate)), DecimalPlaces)
+                            LineAmount = FormatNumber(Decimal.Add(ItemNetRate, ItemBreakRate), DecimalPlaces)
                         End If
                     Else
                         LineAmount = Convert.ToDouble(dr("BDN_AMOUNT"))
@@ -203,7 +201,7 @@ Public Class Pharmacy_DosPrint
                     End If
 
                     If strIsGSTEnabled = "Y" Then
-                        _build.AppendLine(counter.ToString.PadRight(3) + IIf(IsDBNull(dr("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr("ITC_DESC").ToString(), 20).PadRight(20)) + IIf(IsDBNull(dr("BDN_QTY").ToString()), "".PadRight(5), dr("BDN_QTY").ToString().PadLeft(5)) + IIf(IsDBNull(dr("BDN_LOOSE").ToString()), "".PadRight(5), dr("BDN_LOOSE").ToString().PadLeft(5)) + vitemamount.Trim().PadLeft(10) + DiscAmt.ToString().PadLeft(11) + LineAmount.ToString().PadLeft(13) + vCGSTPer.ToString().PadLeft(8) + vCGSTAmt.ToString().PadLeft(10) + vSGSTPer.ToString().PadLeft(10) + vSGSTAmt.ToString().PadLeft(10))
+                        _build.AppendLine(counter.ToString.PadRight(3) + IIf(IsDBNull(dr("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr("ITC_DESC").ToString(), 20).PadRight(20)) + IIf(IsDBNull(dr("BDN_QTY").ToString()), "".PadRight(5), dr("BDN_QTY").ToString().PadLeft(5)) + IIf(IsDBNull(dr("BDN_LOOSE").ToString()), "".PadRight(5), dr("BDN_LOOSE").ToString().PadLeft(5)) + vitemamount.Trim().PadLeft(10) + DiscAmt.ToString().PadLeft(11) + LineAmount.ToString().PadLeft(13) + vCGSTPer.PadLeft(8) + vCGSTAmt.PadLeft(10) + vSGSTPer.PadLeft(10) + vSGSTAmt.PadLeft(10))
                         _build.AppendLine("".PadRight(3) + "Batch:".PadRight(0) + IIf(IsDBNull(dr("ITC_BATCHNO").ToString()), "".PadLeft(10), dr("ITC_BATCHNO").ToString().Trim().PadRight(5)) + "Expiry:".PadLeft(3) + exp.PadRight(3))
                     Else
                         _build.AppendLine(counter.ToString.PadRight(3) + IIf(IsDBNull(dr("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr("ITC_DESC").ToString(), 20).PadRight(20)) + IIf(IsDBNull(dr("ITC_BATCHNO").ToString()), "".PadRight(10), dr("ITC_BATCHNO").ToString().Trim().PadRight(10)) + IIf(IsDBNull(dr("ITD_EXPDATE").ToString()), "".PadRight(10), dr("ITD_EXPDATE").ToString().Trim().PadRight(10)) + IIf(IsDBNull(dr("BDN_QTY").ToString()), "".PadRight(5), dr("BDN_QTY").ToString().PadLeft(5)) + IIf(IsDBNull(dr("BDN_LOOSE").ToString()), "".PadRight(5), dr("BDN_LOOSE").ToString().PadLeft(5)) + vitemamount.Trim().PadLeft(9) + " " + LineAmount.ToString().PadLeft(13))
@@ -221,7 +219,7 @@ Public Class Pharmacy_DosPrint
                     LooseDiscAmt = LooseDiscAmt + Convert.ToDouble(dr("detdisamt"))
                     If Not _dt.Rows.Count = counter And _slno = 6 Then
                         pageno += 1
-                        _build.AppendLine("".ToString().PadRight(30) + "    " + "To be Continued ..." + "Page " & pageno & "  ".PadRight(40) + "".PadRight(30))
+                        _build.AppendLine("".PadRight(30) + "    " + "To be Continued ..." + "Page " & pageno & "  ".PadRight(40) + "".PadRight(30))
                         _build.AppendLine("")
 
                     End If
@@ -238,14 +236,13 @@ Public Class Pharmacy_DosPrint
                         slProcessCount1 = 1
                     End If
                     If _slno = 6 Then
-                        sLineIteration = 0
                         sLineIteration = 14 - (6 + _slno)
                         sLineIteration = sLineIteration + 2 + 6
                         Dim slLineIteration As Integer = 1
                         For slLineIteration = 1 To sLineIteration
                             _build.AppendLine("")
                         Next
-                        _build.AppendLine("".ToString().PadRight(30) + "       Continued ... ".PadRight(40) + "".PadRight(30))
+                        _build.AppendLine("".PadRight(30) + "       Continued ... ".PadRight(40) + "".PadRight(30))
                         _build.AppendLine("Patient Name ".PadRight(13) + ":" + IIf(IsDBNull(_dt.Rows(0).Item("HOC_PTNAME").ToString()), "".PadRight(16), _dt.Rows(0).Item("HOC_PTNAME").ToString().PadRight(16)) + "".PadRight(30) + "Bill No. ".PadRight(13) + ":" + IIf(IsDBNull(_dt.Rows(0).Item("BM_NO").ToString()), "".PadRight(16), _dt.Rows(0).Item("BM_NO").ToString().PadRight(20)))
                         _build.AppendLine("Patient No. ".PadRight(13) + ":" + IIf(IsDBNull(_dt.Rows(0).Item("PT_NO").ToString()), "".PadRight(16), _dt.Rows(0).Item("PT_NO").ToString().PadRight(16)) + "Doctor".PadRight(8) + ":" + IIf(IsDBNull(_dt.Rows(0).Item("DOC_NAME").ToString()), "".PadRight(21), _dt.Rows(0).Item("DOC_NAME").ToString().PadRight(21)) + "Date ".PadRight(13) + ":" + _dt.Rows(0).Item("billdate").ToString().PadRight(20))
                         If strIsGSTEnabled = "Y" Then
@@ -275,7 +272,7 @@ Public Class Pharmacy_DosPrint
                             _build.AppendLine("".PadLeft(40) + "Total : ".PadLeft(20) + FormatNumber(AmountAfterDisc, DecimalPlaces).PadLeft(16))
                         End If
 
-                        Dim NetAmount As String = FormatNumber(Convert.ToDecimal(AmountAfterDisc), DecimalPlaces)
+                        Dim NetAmount As String = FormatNumber(AmountAfterDisc, DecimalPlaces)
                         Dim RAmount As Decimal
                         If dr("BMC_CACR") = "M" Then
                             RAmount = 0.0
@@ -286,11 +283,11 @@ Public Class Pharmacy_DosPrint
                         _build.AppendLine("In words : " + GetInString)
                         If strIsGSTEnabled = "Y" Then
                             _build.AppendLine("-------------------------------------------------------------------------------------------------------------")
-                            _build.AppendLine("User : " + IIf(IsDBNull(UserName), "".PadRight(30), UserName.ToString().PadRight(30)) + "Counter :".PadLeft(15) + IIf(IsDBNull(countername), "".PadRight(20), countername.ToString().PadRight(20)) + Chr(27) + "E" + Chr(27) + "W1" + FormatNumber(RAmount, DecimalPlaces).PadLeft(19) + Chr(27) + "F" + Chr(27) + "W0")
+                            _build.AppendLine("User : " + IIf(IsDBNull(UserName), "".PadRight(30), UserName.PadRight(30)) + "Counter :".PadLeft(15) + IIf(IsDBNull(countername), "".PadRight(20), countername.PadRight(20)) + Chr(27) + "E" + Chr(27) + "W1" + FormatNumber(RAmount, DecimalPlaces).PadLeft(19) + Chr(27) + "F" + Chr(27) + "W0")
 
                         Else
                             _build.AppendLine("-------------------------------------------------------------------------------------------------------------")
-                            _build.AppendLine("User : " + IIf(IsDBNull(UserName), "".PadRight(30), UserName.ToString().PadRight(11)) + "Counter :".PadLeft(15) + IIf(IsDBNull(countername), "".PadRight(20), countername.ToString().PadRight(20)) + Chr(27) + "E" + Chr(27) + "W1" + FormatNumber(RAmount, DecimalPlaces).PadLeft(19) + Chr(27) + "F" + Chr(27) + "W0")
+                            _build.AppendLine("User : " + IIf(IsDBNull(UserName), "".PadRight(30), UserName.PadRight(11)) + "Counter :".PadLeft(15) + IIf(IsDBNull(countername), "".PadRight(20), countername.PadRight(20)) + Chr(27) + "E" + Chr(27) + "W1" + FormatNumber(RAmount, DecimalPlaces).PadLeft(19) + Chr(27) + "F" + Chr(27) + "W0")
 
                         End If
 
@@ -422,7 +419,6 @@ Public Class Pharmacy_DosPrint
                     If Convert.ToDecimal(sgstamt) < 0 Then
                         sgstamt = 0
                     End If
-                    Dim Ntotal As Decimal = Decimal.Add(Decimal.Add(_LineAmount, Convert.ToDecimal(cgstamt)), Convert.ToDecimal(sgstamt))
                     Dim detldisamt As Object = IIf(IsDBNull(dr("detldiscamt").ToString()), FormatNumber(0, DecimalPlaces), dr("detldiscamt").ToString())
                     Dim expirationDate As Object = IIf(IsDBNull(dr("ITD_EXPDATE").ToString()), "", dr("ITD_EXPDATE").ToString().Trim())
                     Dim TaxOnNet As Object = IIf(IsDBNull(dr("MRC_TAXONNET").ToString()), "N", dr("MRC_TAXONNET").ToString())
@@ -431,7 +427,7 @@ Public Class Pharmacy_DosPrint
 
                     If IsGST = "Y" Then
                         _LineAmount = Convert.ToDecimal(detlmrnamount)
-                        Gnettotal = Decimal.Add(Decimal.Add(Convert.ToDecimal(_LineAmount), Convert.ToDecimal(cgstamt)), Convert.ToDecimal(sgstamt))
+                        Gnettotal = Decimal.Add(Decimal.Add(_LineAmount, Convert.ToDecimal(cgstamt)), Convert.ToDecimal(sgstamt))
                     Else
                         _LineAmount = detlmrnamount
                         Gnettotal = _LineAmount
@@ -446,7 +442,7 @@ Public Class Pharmacy_DosPrint
                         exp = mon + "/" + yr
                     End If
                     If IsGST = "Y" Then
-                        _build.AppendLine(_counter.ToString.PadRight(3) + IIf(IsDBNull(dr("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr("ITC_DESC").ToString(), 20).PadRight(20)) + IIf(IsDBNull(dr("detlqty").ToString()), "".PadRight(5), dr("detlqty").ToString().PadLeft(5)) + IIf(IsDBNull(dr("detlLoose").ToString()), "".PadRight(5), dr("detlLoose").ToString().PadLeft(5)) + itemamount.Trim().PadLeft(10) + detldisamt.ToString().PadLeft(11) + _LineAmount.ToString().PadLeft(13) + cgstper.ToString().PadLeft(8) + cgstamt.ToString().PadLeft(10) + sgstper.ToString().PadLeft(10) + sgstamt.ToString().PadLeft(10))
+                        _build.AppendLine(_counter.ToString.PadRight(3) + IIf(IsDBNull(dr("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr("ITC_DESC").ToString(), 20).PadRight(20)) + IIf(IsDBNull(dr("detlqty").ToString()), "".PadRight(5), dr("detlqty").ToString().PadLeft(5)) + IIf(IsDBNull(dr("detlLoose").ToString()), "".PadRight(5), dr("detlLoose").ToString().PadLeft(5)) + itemamount.Trim().PadLeft(10) + detldisamt.ToString().PadLeft(11) + _LineAmount.ToString().PadLeft(13) + cgstper.PadLeft(8) + cgstamt.PadLeft(10) + sgstper.PadLeft(10) + sgstamt.PadLeft(10))
                         _build.AppendLine("".PadRight(3) + "Batch:".PadRight(0) + IIf(IsDBNull(dr("ITC_BATCHNO").ToString()), "".PadLeft(10), dr("ITC_BATCHNO").ToString().Trim().PadRight(5)) + "Expiry:".PadLeft(3) + exp.PadRight(3))
                     Else
                         _build.AppendLine(_counter.ToString.PadRight(3) + IIf(IsDBNull(dr("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr("ITC_DESC").ToString(), 20).PadRight(20)) + IIf(IsDBNull(dr("ITC_BATCHNO").ToString()), "".PadRight(10), dr("ITC_BATCHNO").ToString().Trim().PadRight(10)) + IIf(IsDBNull(dr("ITD_EXPDATE").ToString()), "".PadRight(10), dr("ITD_EXPDATE").ToString().Trim().PadRight(10)) + IIf(IsDBNull(dr("detlqty").ToString()), "".PadRight(5), dr("detlqty").ToString().PadLeft(5)) + IIf(IsDBNull(dr("detlLoose").ToString()), "".PadRight(5), dr("detlLoose").ToString().PadLeft(5)) + itemamount.Trim().PadLeft(7) + " " + _LineAmount.ToString().PadLeft(15))
@@ -457,7 +453,7 @@ Public Class Pharmacy_DosPrint
 
                     If Not _dtMedicineBll.Rows.Count = _counter And _slno = 6 Then
                         _pageno += 1
-                        _build.AppendLine("".ToString().PadRight(30) + "    " + "To be Continued ..." + "Page " & _pageno & "  ".PadRight(40) + "".PadRight(30))
+                        _build.AppendLine("".PadRight(30) + "    " + "To be Continued ..." + "Page " & _pageno & "  ".PadRight(40) + "".PadRight(30))
                         _build.AppendLine("")
 
                     End If
@@ -476,14 +472,13 @@ Public Class Pharmacy_DosPrint
                     End If
 
                     If _slno = 6 Then
-                        slcount = 0
                         slcount = 14 - (6 + _slno)
                         slcount = slcount + 2 + 6
                         Dim slLineIteration As Integer = 1
                         For slLineIteration = 1 To slcount
                             _build.AppendLine("")
                         Next
-                        _build.AppendLine("".ToString().PadRight(30) + "       Continued ... ".PadRight(40) + "".PadRight(30))
+                        _build.AppendLine("".PadRight(30) + "       Continued ... ".PadRight(40) + "".PadRight(30))
                         If IsGST = "Y" Then
                             _build.AppendLine("Patient Name ".PadRight(13) + ":" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString()), "".PadRight(20), _dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString().Trim().PadRight(20)) + "GSTIN :" + GSTValue.PadRight(20) + "Bill No. :" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("BM_NO").ToString()), "".PadRight(26), _dtMedicineBll.Rows(0).Item("BM_NO").ToString().PadRight(26)))
                         Else
@@ -526,11 +521,11 @@ Public Class Pharmacy_DosPrint
                         _build.AppendLine("In words : " + GetInString)
                         If IsGST = "Y" Then
                             _build.AppendLine("-------------------------------------------------------------------------------------------------------------")
-                            _build.AppendLine("User : " + IIf(IsDBNull(UserName), "".PadRight(11), UserName.ToString().PadRight(11)) + "Counter :".PadLeft(24) + IIf(IsDBNull(_countername), "".PadRight(20), _countername.ToString().PadRight(20)) + Chr(27) + "E" + Chr(27) + "W1" + FormatNumber(retAmount, DecimalPlaces).PadLeft(19) + Chr(27) + "F" + Chr(27) + "W0")
+                            _build.AppendLine("User : " + IIf(IsDBNull(UserName), "".PadRight(11), UserName.PadRight(11)) + "Counter :".PadLeft(24) + IIf(IsDBNull(_countername), "".PadRight(20), _countername.PadRight(20)) + Chr(27) + "E" + Chr(27) + "W1" + FormatNumber(retAmount, DecimalPlaces).PadLeft(19) + Chr(27) + "F" + Chr(27) + "W0")
 
                         Else
                             _build.AppendLine("-------------------------------------------------------------------------------------------------------------")
-                            _build.AppendLine("User : " + IIf(IsDBNull(UserName), "".PadRight(30), UserName.ToString().PadRight(11)) + "Counter :".PadLeft(15) + IIf(IsDBNull(_countername), "".PadRight(20), _countername.ToString().PadRight(20)) + Chr(27) + "E" + Chr(27) + "W1" + FormatNumber(retAmount, DecimalPlaces).PadLeft(19) + Chr(27) + "F" + Chr(27) + "W0")
+                            _build.AppendLine("User : " + IIf(IsDBNull(UserName), "".PadRight(30), UserName.PadRight(11)) + "Counter :".PadLeft(15) + IIf(IsDBNull(_countername), "".PadRight(20), _countername.PadRight(20)) + Chr(27) + "E" + Chr(27) + "W1" + FormatNumber(retAmount, DecimalPlaces).PadLeft(19) + Chr(27) + "F" + Chr(27) + "W0")
                         End If
 
                         Dim slLineIteration1 As Integer = 0
@@ -691,14 +686,13 @@ Public Class Pharmacy_DosPrint
                         Dim vSGSTPer As String = FormatNumber(IIf(IsDBNull(dr1("BDN_SGSTPER").ToString()), 0, dr1("BDN_SGSTPER").ToString()), DecimalPlaces)
                         Dim vSGSTAmt As String = FormatNumber(IIf(IsDBNull(dr1("BDN_SGSTAMT").ToString()), 0, dr1("BDN_SGSTAMT").ToString()), DecimalPlaces)
                         Dim vTaxOnNet As Object = IIf(IsDBNull(dr1("BDC_TAXONNET").ToString()), "N", dr1("BDC_TAXONNET").ToString())
-                        Dim vGST_TAmt As Decimal = Decimal.Add(Convert.ToDecimal(retCGSTAmt), Convert.ToDecimal(retSGSTAmt))
                         Dim vSalePer As Object = IIf(IsDBNull(dr1("TXN_SALPER").ToString()), "0", dr1("TXN_SALPER").ToString())
                         TotalNet_Amount = Decimal.Add(TotalNet_Amount, Convert.ToDecimal(vSaleTax))
 
                         ltotal_amount = FormatNumber(Decimal.Add(ItemNetRate, ItemBreakRate).ToString().Replace(",", ""), DecimalPlaces)
                         lgross_amount = ltotal_amount
 
-                        leachDisamt = (Decimal.Multiply(Convert.ToDecimal(ltotal_amount), Convert.ToDecimal(retDiscPer))) / 100
+                        leachDisamt = (Decimal.Multiply(ltotal_amount, retDiscPer)) / 100
                         If IsGST = "Y" Then
 
                             If vTaxOnNet = "Y" Then
@@ -718,8 +712,7 @@ Public Class Pharmacy_DosPrint
                             If (PatIpOpMode = "Y") Then
 
                                 If vTaxOnNet = "Y" Then
-                                    Dim somenet = ltotal_amount
-                                    lSaleTaxAmt = somenet * Convert.ToDouble(vSalePer) / 100
+                                    lSaleTaxAmt = ltotal_amount * Convert.ToDouble(vSalePer) / 100
                                 Else
                                     lSaleTaxAmt = lgross_amount * Convert.ToDouble(vSalePer) / 100
                                 End If
@@ -729,15 +722,14 @@ Public Class Pharmacy_DosPrint
                             End If
                         Else
                             If vTaxOnNet = "Y" Then
-                                Dim somenet = ltotal_amount
-                                lSaleTaxAmt = somenet * Convert.ToDouble(vSalePer) / 100
+                                lSaleTaxAmt = ltotal_amount * Convert.ToDouble(vSalePer) / 100
                             Else
                                 lSaleTaxAmt = lgross_amount * Convert.ToDouble(vSalePer) / 100
                             End If
                         End If
 
-                        vCGSTAmt = FormatNumber(Convert.ToDouble(Convert.ToDecimal(ltotal_amount)) * CDbl(vCGSTPer) / 100, DecimalPlaces)
-                        vSGSTAmt = FormatNumber(Convert.ToDouble(Convert.ToDecimal(ltotal_amount)) * CDbl(vSGSTPer) / 100, DecimalPlaces)
+                        vCGSTAmt = FormatNumber(Convert.ToDouble(ltotal_amount) * CDbl(vCGSTPer) / 100, DecimalPlaces)
+                        vSGSTAmt = FormatNumber(Convert.ToDouble(ltotal_amount) * CDbl(vSGSTPer) / 100, DecimalPlaces)
                         If Convert.ToDecimal(vCGSTAmt) < 0 Then
                             vCGSTAmt = 0
                         End If
@@ -748,7 +740,7 @@ Public Class Pharmacy_DosPrint
 
                         Dim lGSTAmt As Decimal = Decimal.Add(Convert.ToDecimal(vCGSTAmt), Convert.ToDecimal(vSGSTAmt))
 
-                        totalrate = FormatNumber(Convert.ToDouble(Decimal.Add(Decimal.Add(Convert.ToDecimal(ItemNetRate), Convert.ToDecimal(ItemBreakRate)), lGSTAmt)) - Convert.ToDouble(leachDisamt), DecimalPlaces)
+                        totalrate = FormatNumber(Convert.ToDouble(Decimal.Add(Decimal.Add(ItemNetRate, ItemBreakRate), lGSTAmt)) - Convert.ToDouble(leachDisamt), DecimalPlaces)
                         totallinededuction = Decimal.Add(totallinededuction, totalrate)
 
                         Dim expirationDate As Object
@@ -762,7 +754,7 @@ Public Class Pharmacy_DosPrint
 
 
                         If IsGST = "Y" Then
-                            _build.AppendLine(_counter.ToString.PadRight(3) + IIf(IsDBNull(dr1("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr1("ITC_DESC").ToString(), 20).PadRight(20)) + qty.ToString().PadLeft(5) + looseqty.ToString().PadLeft(5) + vitemamount.Trim().PadLeft(10) + leachDisamt.ToString().PadLeft(11) + ltotal_amount.ToString().PadLeft(13) + vCGSTPer.ToString().PadLeft(8) + vCGSTAmt.ToString().PadLeft(10) + vSGSTPer.ToString().PadLeft(10) + vSGSTAmt.ToString().PadLeft(10))
+                            _build.AppendLine(_counter.ToString.PadRight(3) + IIf(IsDBNull(dr1("ITC_DESC").ToString()), "".PadRight(20), TrimData(dr1("ITC_DESC").ToString(), 20).PadRight(20)) + qty.ToString().PadLeft(5) + looseqty.ToString().PadLeft(5) + vitemamount.Trim().PadLeft(10) + leachDisamt.ToString().PadLeft(11) + ltotal_amount.ToString().PadLeft(13) + vCGSTPer.PadLeft(8) + vCGSTAmt.PadLeft(10) + vSGSTPer.PadLeft(10) + vSGSTAmt.PadLeft(10))
                             _build.AppendLine("".PadRight(3) + "Batch:".PadRight(0) + IIf(IsDBNull(dr1("ITC_BATCHNO").ToString()), "".PadLeft(10), dr1("ITC_BATCHNO").ToString().Trim().PadRight(5)) + "Expiry:".PadLeft(3) + exp.PadRight(2))
 
                         Else
@@ -776,7 +768,7 @@ Public Class Pharmacy_DosPrint
                         DiscAmt = DiscAmt + Convert.ToDouble(dr1("detdisamt"))
                         If Not billdata.Rows.Count = billcounter And _sLineno = 6 Then
                             _pageno += 1
-                            _build.AppendLine("".ToString().PadRight(30) + "    " + "To be Continued ..." + "Page " & _pageno & "  ".PadRight(40) + "".PadRight(30))
+                            _build.AppendLine("".PadRight(30) + "    " + "To be Continued ..." + "Page " & _pageno & "  ".PadRight(40) + "".PadRight(30))
                             _build.AppendLine("")
                         End If
                         If billdata.Rows.Count = billcounter And _sLineno <= 2 Then
@@ -794,14 +786,13 @@ Public Class Pharmacy_DosPrint
 
 
                         If _sLineno = 6 Then
-                            slcount = 0
                             slcount = 14 - (6 + _sLineno)
                             slcount = slcount + 2 + 6
                             Dim slLineIteration As Integer = 1
                             For slLineIteration = 1 To slcount
                                 _build.AppendLine("")
                             Next
-                            _build.AppendLine("".ToString().PadRight(30) + "       Continued ... ".PadRight(40) + "".PadRight(30))
+                            _build.AppendLine("".PadRight(30) + "       Continued ... ".PadRight(40) + "".PadRight(30))
 
                             If IsGST = "Y" Then
                                 _build.AppendLine("Patient Name ".PadRight(13) + ":" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString()), "".PadRight(20), _dtMedicineBll.Rows(0).Item("HOC_PTNAME").ToString().Trim().PadRight(20)) + "GSTIN :" + GSTValue.PadRight(20) + "Bill No. :" + IIf(IsDBNull(_dtMedicineBll.Rows(0).Item("BM_NO").ToString()), "".PadRight(26), _dtMedicineBll.Rows(0).Item("BM_NO").ToString().PadRight(26)))
@@ -828,8 +819,6 @@ Public Class Pharmacy_DosPrint
 
                         If sProcessCount = 1 Then
 
-                            _TotalRate = _TotalRate
-
                             If IsGST = "Y" Then
                                 _build.AppendLine("-------------------------------------------------------------------------------------------------------------")
                                 _build.AppendLine("".PadLeft(20) + "".PadLeft(6) + "Total Amount(Tax.amt+GST) : ".PadLeft(14) + FormatNumber(_TotalRate, DecimalPlaces).PadLeft(13) + "".PadLeft(6) + "GST(CGST+SGST) : ".PadLeft(20) + _TotalGSTAmt.ToString().PadLeft(12))
@@ -839,13 +828,12 @@ Public Class Pharmacy_DosPrint
                                 _build.AppendLine("".PadLeft(40) + "Total : ".PadLeft(20) + FormatNumber(_TotalRate, DecimalPlaces).PadLeft(16))
                             End If
 
-                            Dim TaxableAmount As String = FormatNumber(Decimal.Add(Convert.ToDecimal(totallinededuction), _ExciseTaxAmt), DecimalPlaces)
                             Dim Round_Amount As Decimal
 
                             If dr1("BMC_CACR") = "M" Then
                                 Round_Amount = 0.0
                             Else
-                                Round_Amount = Math.Round(Convert.ToDecimal(_TotalRate), 0)
+                                Round_Amount = Math.Round(_TotalRate, 0)
                             End If
                             Dim GetInString = GetInWords(Round_Amount.ToString())
                             If dr1("BMC_CACR") = "M" Then
@@ -854,11 +842,11 @@ Public Class Pharmacy_DosPrint
                             _build.AppendLine("In words : " + GetInString)
                             If IsGST = "Y" Then
                                 _build.AppendLine("-------------------------------------------------------------------------------------------------------------")
-                                _build.AppendLine("User : " + IIf(IsDBNull(UserName), "".PadRight(11), UserName.ToString().PadRight(11)) + "Counter :".PadLeft(24) + IIf(IsDBNull(_countername), "".PadRight(20), _countername.ToString().PadRight(20)) + Chr(27) + "E" + Chr(27) + "W1" + FormatNumber(Round_Amount, DecimalPlaces).PadLeft(19) + Chr(27) + "F" + Chr(27) + "W0")
+                                _build.AppendLine("User : " + IIf(IsDBNull(UserName), "".PadRight(11), UserName.PadRight(11)) + "Counter :".PadLeft(24) + IIf(IsDBNull(_countername), "".PadRight(20), _countername.PadRight(20)) + Chr(27) + "E" + Chr(27) + "W1" + FormatNumber(Round_Amount, DecimalPlaces).PadLeft(19) + Chr(27) + "F" + Chr(27) + "W0")
 
                             Else
                                 _build.AppendLine("-------------------------------------------------------------------------------------------------------------")
-                                _build.AppendLine("User : " + IIf(IsDBNull(UserName), "".PadRight(11), UserName.ToString().PadRight(11)) + "Counter :".PadLeft(15) + IIf(IsDBNull(_countername), "".PadRight(20), _countername.ToString().PadRight(20)) + Chr(27) + "E" + Chr(27) + "W1" + FormatNumber(Round_Amount, DecimalPlaces).PadLeft(19) + Chr(27) + "F" + Chr(27) + "W0")
+                                _build.AppendLine("User : " + IIf(IsDBNull(UserName), "".PadRight(11), UserName.PadRight(11)) + "Counter :".PadLeft(15) + IIf(IsDBNull(_countername), "".PadRight(20), _countername.PadRight(20)) + Chr(27) + "E" + Chr(27) + "W1" + FormatNumber(Round_Amount, DecimalPlaces).PadLeft(19) + Chr(27) + "F" + Chr(27) + "W0")
                             End If
 
                             Dim slLineIteration1 As Integer = 0
@@ -897,7 +885,7 @@ Public Class Pharmacy_DosPrint
             Dim result As String = "0.00"
             Dim ObjBLL As New PharmacyBLL
             Dim DS As New DataTable
-            Dim array As Array = ouCode.ToString().Split(",")
+            Dim array As Array = ouCode.Split(",")
             ouCode = (CType(array.GetValue(0), String))
             DS = ObjBLL.GetPharmacyRoudingDetails(phCounterCode, Session("HoCode"), ouCode)
             If DS.Rows.Count > 0 Then
