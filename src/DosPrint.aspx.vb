@@ -70,11 +70,11 @@ Public Class Pharmacy_DosPrint
         CounterCode = Request("CounterCode")
         countername = Request("CounterName")
         Dim UserName As String = Request("UserName")
-        Dim LooseDiscAmt As Decimal = 0.0
+        Dim TotalDiscAmt As Decimal = 0.0
         Dim TotalGSTAmt As Decimal = 0.0
         Dim AmountAfterDisc As Decimal = 0.0
         Dim DiscAmt As Double = 0.0
-        Dim ExciseTaxAmt As Decimal = 0.0
+        Dim TotalCessAmt As Decimal = 0.0
         Dim LineAmount As Decimal = 0.0
         Dim ItemBreakRate As Decimal = 0.0
         Dim ItemNetRate As Decimal = 0.0
@@ -85,13 +85,13 @@ Public Class Pharmacy_DosPrint
         Dim sLineIteration As Integer = 0
         Try
             Dim iPrintCount As Integer = ot.GetPrintCount(BmcSlno)
-            Dim _dtCess As New DataTable
+            Dim _dtMultiHospital As New DataTable
             Dim strIsGSTEnabled As String = "N"
-            _dtCess = ObjMedicineBll.GetMultiHospitalDetails(Session("HoCode"))
+            _dtMultiHospital = ObjMedicineBll.GetMultiHospitalDetails(Session("HoCode"))
             Dim GSTValue As String = ""
-            If _dtCess.Rows.Count > 0 Then
-                strIsGSTEnabled = _dtCess.Rows(0).Item("MHC_GST").ToString()
-                GSTValue = _dtCess.Rows(0).Item("MHC_GSTIN").ToString()
+            If _dtMultiHospital.Rows.Count > 0 Then
+                strIsGSTEnabled = _dtMultiHospital.Rows(0).Item("MHC_GST").ToString()
+                GSTValue = _dtMultiHospital.Rows(0).Item("MHC_GSTIN").ToString()
             End If
             Dim DecimalPlaces As Decimal = Convert.ToDecimal(_HospitalDto.HospitalDecimal)
             _dt = ObjBLL.PB_BilledDetails(BmcSlno)
@@ -215,8 +215,8 @@ Public Class Pharmacy_DosPrint
 
 
                     TotalGSTAmt = Decimal.Add(TotalGSTAmt, Decimal.Add(Convert.ToDecimal(vCGSTAmt), Convert.ToDecimal(vSGSTAmt)))
-                    ExciseTaxAmt = ExciseTaxAmt + vitemcess
-                    LooseDiscAmt = LooseDiscAmt + Convert.ToDouble(dr("detdisamt"))
+                    TotalCessAmt = TotalCessAmt + vitemcess
+                    TotalDiscAmt = TotalDiscAmt + Convert.ToDouble(dr("detdisamt"))
                     If Not _dt.Rows.Count = counter And _slno = 6 Then
                         pageno += 1
                         _build.AppendLine("".PadRight(30) + "    " + "To be Continued ..." + "Page " & pageno & "  ".PadRight(40) + "".PadRight(30))
@@ -335,7 +335,7 @@ Public Class Pharmacy_DosPrint
         Dim _sMRCSlno As String
         Dim _lineCount As Integer = 0
 
-        Dim _ExciseTaxAmt As Decimal = 0.0
+        Dim _TotalCessAmt As Decimal = 0.0
         Dim _TotalGSTAmt As Decimal = 0.0
         Dim _LineAmount As Decimal = 0.0
         Dim _TotalRate As Decimal = 0.0
@@ -406,7 +406,7 @@ Public Class Pharmacy_DosPrint
                     _slno = _slno + 2
                     Dim detlmrnamount As String = FormatNumber(IIf(IsDBNull(dr("detlmrnamount").ToString()), 0, dr("detlmrnamount").ToString()), DecimalPlaces)
                     Dim detldiscamt As String = FormatNumber(IIf(IsDBNull(dr("detldiscamt").ToString()), 0, dr("detldiscamt").ToString()), DecimalPlaces)
-                    Dim detlexcisetax As String = FormatNumber(IIf(IsDBNull(dr("MRN_SALETAX").ToString()), 0, dr("MRN_SALETAX").ToString()), DecimalPlaces)
+                    Dim detlsaletax As String = FormatNumber(IIf(IsDBNull(dr("MRN_SALETAX").ToString()), 0, dr("MRN_SALETAX").ToString()), DecimalPlaces)
                     Dim itemamount As String = FormatNumber(IIf(IsDBNull(dr("ITN_MRP").ToString()), 0, dr("ITN_MRP").ToString()), DecimalPlaces)
                     Dim itemcess As String = FormatNumber(IIf(IsDBNull(dr("mrn_cess").ToString()), 0, dr("mrn_cess").ToString()), DecimalPlaces)
                     Dim cgstper As String = FormatNumber(IIf(IsDBNull(dr("MRN_CGSTPER").ToString()), 0, dr("MRN_CGSTPER").ToString()), DecimalPlaces)
@@ -449,7 +449,7 @@ Public Class Pharmacy_DosPrint
                     End If
                     _TotalGSTAmt = Decimal.Add(_TotalGSTAmt, Decimal.Add(Convert.ToDecimal(cgstamt), Convert.ToDecimal(sgstamt)))
                     Total_Amount = Decimal.Add(Total_Amount, Gnettotal)
-                    _ExciseTaxAmt = _ExciseTaxAmt + itemcess
+                    _TotalCessAmt = _TotalCessAmt + itemcess
 
                     If Not _dtMedicineBll.Rows.Count = _counter And _slno = 6 Then
                         _pageno += 1
@@ -583,7 +583,7 @@ Public Class Pharmacy_DosPrint
                     End If
 
                     _TotalRate = 0.0
-                    _ExciseTaxAmt = 0.0
+                    _TotalCessAmt = 0.0
                     _TotalGSTAmt = 0.0
                     totallinededuction = 0.0
 
@@ -764,7 +764,7 @@ Public Class Pharmacy_DosPrint
 
                         _TotalRate = Decimal.Add(Decimal.Add(_TotalRate, ltotal_amount), Decimal.Add(Convert.ToDecimal(vCGSTAmt), Convert.ToDecimal(vSGSTAmt)))
                         _TotalGSTAmt = Decimal.Add(_TotalGSTAmt, Decimal.Add(Convert.ToDecimal(vCGSTAmt), Convert.ToDecimal(vSGSTAmt)))
-                        _ExciseTaxAmt = _ExciseTaxAmt + vitemcess
+                        _TotalCessAmt = _TotalCessAmt + vitemcess
                         DiscAmt = DiscAmt + Convert.ToDouble(dr1("detdisamt"))
                         If Not billdata.Rows.Count = billcounter And _sLineno = 6 Then
                             _pageno += 1
