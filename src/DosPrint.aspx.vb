@@ -81,10 +81,9 @@ Public Class Pharmacy_DosPrint
         Dim TotalRate As Decimal = 0.0
         Dim slProcessCount1 As Integer = 0
         Dim pageno As Integer = 1
-        Dim ot As New PharmacyBLL
         Dim sLineIteration As Integer = 0
         Try
-            Dim iPrintCount As Integer = ot.GetPrintCount(BmcSlno)
+            Dim iPrintCount As Integer = ObjBLL.GetPrintCount(BmcSlno)
             Dim _dtMultiHospital As New DataTable
             Dim strIsGSTEnabled As String = "N"
             _dtMultiHospital = ObjMedicineBll.GetMultiHospitalDetails(Session("HoCode"))
@@ -314,7 +313,7 @@ Public Class Pharmacy_DosPrint
                 _build.AppendLine(Chr(18)) ' For Epson Printer.
                 Response.Write(_build)
                 iPrintCount = iPrintCount + 1
-                ot.UpdateBillForPrint(BmcSlno, iPrintCount + 1)
+                ObjBLL.UpdateBillForPrint(BmcSlno, iPrintCount + 1)
             End If
         Catch ex As Exception
             _genFun.AddToLogFile("Method : " + System.Reflection.MethodBase.GetCurrentMethod().Name + " , Exception: " + ex.Message + " Exception Path : " + System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
@@ -2267,8 +2266,6 @@ Public Class Pharmacy_DosPrint
     End Function
     Public Sub PrintPrescriptionSticker(ByVal sBmcSlno As String, ByVal sRegional As String, ByVal sBillType As String)
         Try
-            Dim _build As New Text.StringBuilder()
-            Dim _doSetDto As New DoctorSettingsDto
             Dim _dt As New DataTable
             Dim ObjBLL As New PharmacyBLL
             If sBmcSlno = "" Then
@@ -2276,7 +2273,6 @@ Public Class Pharmacy_DosPrint
             End If
             _dt = ObjBLL.GetMedicinePrescriptionSticker("'" + sBmcSlno + "'", sBillType)
             If _dt.Rows.Count > 0 Then
-                Dim ssBll As New Cylaza.Mediware.CAS.Domain.SettingsBLL
                 Dim hodto As New HospitalDto()
                 Dim hoBLL As New HospitalBLL()
                 Dim criteria As New Criteria()

@@ -1,4 +1,0 @@
-Namespace Cylaza.Mediware.CAS.Domain
-    Public Class SettingsBLL
-    End Class
-End Namespace
