@@ -573,9 +573,9 @@ Public Class Pharmacy_DosPrint
                     Dim ltotal_amount As Decimal = Nothing
                     Dim lgross_amount As Decimal = Nothing
                     Dim totalrate As Decimal = Nothing
-                    Dim TotalNet_Amount As Decimal = Nothing
-                    Dim totallinededuction As Decimal = Nothing
-                    Dim DiscAmt As Decimal = Nothing
+                    Dim TotalSaleTax As Decimal = Nothing
+                    Dim TotalLineRate As Decimal = Nothing
+                    Dim TotalDiscAmt As Decimal = Nothing
                     Dim Cacr As String = ""
                     If billdata.Rows(0).Item("BMC_CACR").ToString() = "M" Then
                         Cacr = "(Complimentary)"
@@ -584,7 +584,7 @@ Public Class Pharmacy_DosPrint
                     _TotalRate = 0.0
                     _TotalCessAmt = 0.0
                     _TotalGSTAmt = 0.0
-                    totallinededuction = 0.0
+                    TotalLineRate = 0.0
 
                     For pageno = 1 To 6
                         _build.AppendLine("")
@@ -686,7 +686,7 @@ Public Class Pharmacy_DosPrint
                         Dim vSGSTAmt As String = FormatNumber(IIf(IsDBNull(dr1("BDN_SGSTAMT").ToString()), 0, dr1("BDN_SGSTAMT").ToString()), DecimalPlaces)
                         Dim vTaxOnNet As Object = IIf(IsDBNull(dr1("BDC_TAXONNET").ToString()), "N", dr1("BDC_TAXONNET").ToString())
                         Dim vSalePer As Object = IIf(IsDBNull(dr1("TXN_SALPER").ToString()), "0", dr1("TXN_SALPER").ToString())
-                        TotalNet_Amount = Decimal.Add(TotalNet_Amount, Convert.ToDecimal(vSaleTax))
+                        TotalSaleTax = Decimal.Add(TotalSaleTax, Convert.ToDecimal(vSaleTax))
 
                         ltotal_amount = FormatNumber(Decimal.Add(ItemNetRate, ItemBreakRate).ToString().Replace(",", ""), DecimalPlaces)
                         lgross_amount = ltotal_amount
@@ -740,7 +740,7 @@ Public Class Pharmacy_DosPrint
                         Dim lGSTAmt As Decimal = Decimal.Add(Convert.ToDecimal(vCGSTAmt), Convert.ToDecimal(vSGSTAmt))
 
                         totalrate = FormatNumber(Convert.ToDouble(Decimal.Add(Decimal.Add(ItemNetRate, ItemBreakRate), lGSTAmt)) - Convert.ToDouble(leachDisamt), DecimalPlaces)
-                        totallinededuction = Decimal.Add(totallinededuction, totalrate)
+                        TotalLineRate = Decimal.Add(TotalLineRate, totalrate)
 
                         Dim expirationDate As Object
                         expirationDate = IIf(IsDBNull(dr1("ITD_EXPDATE").ToString()), "", dr1("ITD_EXPDATE").ToString().Trim())
@@ -764,7 +764,7 @@ Public Class Pharmacy_DosPrint
                         _TotalRate = Decimal.Add(Decimal.Add(_TotalRate, ltotal_amount), Decimal.Add(Convert.ToDecimal(vCGSTAmt), Convert.ToDecimal(vSGSTAmt)))
                         _TotalGSTAmt = Decimal.Add(_TotalGSTAmt, Decimal.Add(Convert.ToDecimal(vCGSTAmt), Convert.ToDecimal(vSGSTAmt)))
                         _TotalCessAmt = _TotalCessAmt + vitemcess
-                        DiscAmt = DiscAmt + Convert.ToDouble(dr1("detdisamt"))
+                        TotalDiscAmt = TotalDiscAmt + Convert.ToDouble(dr1("detdisamt"))
                         If Not billdata.Rows.Count = billcounter And _sLineno = 6 Then
                             _pageno += 1
                             _build.AppendLine("".PadRight(30) + "    " + "To be Continued ..." + "Page " & _pageno & "  ".PadRight(40) + "".PadRight(30))
